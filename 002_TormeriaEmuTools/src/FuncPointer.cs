@@ -1,0 +1,6 @@
+using System;
+
+namespace Tormeria.EmuTools {
+    // Delegate Declaration:
+    internal delegate void FuncPointer();
+}

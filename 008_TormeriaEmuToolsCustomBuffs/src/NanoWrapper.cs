@@ -1,0 +1,223 @@
+using System;
+using System.Linq;
+using Tormeria.EmuTools.Data.Nano;
+
+namespace Tormeria.EmuTools.CustomBuffs
+{
+    class NanoWrapper
+    {
+        private NanoData _NanoData;
+
+        public NanoWrapper(NanoData nanoData)
+        {
+            _NanoData = nanoData;
+        }
+
+        public bool IsSelfOnly()
+        {
+            foreach (OnUse oUse in _NanoData.OnUse.Values)
+            {
+                if (oUse.Type != OnUse.eOnUseTypes.Self && oUse.Type != OnUse.eOnUseTypes.CriterionSelf)
+                     return false;
+            }
+
+            return true;
+        }
+
+        public bool IsCastableOnPerson()
+        {
+            foreach (OnUse oUse in _NanoData.OnUse.Values)
+            {
+                if (oUse.Type != OnUse.eOnUseTypes.AllPlayers && oUse.Type != OnUse.eOnUseTypes.SelectedPlayers)
+                    return false;
+            }
+
+            return true;
+        }
+
+        public bool HasCastableNCU()
+        {
+            return (_NanoData.NCU > 0);
+        }
+
+        public bool TeamCastAll()
+        {
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembers));
+        }
+
+        public bool AreaCastAll()
+        {
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersWithinRange));
+        }
+
+        public bool TeamCastNotSelf()
+        {
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersNotCaster));
+        }
+
+        public bool AreaCastNotSelf()
+        {
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersWithinRangeNotCaster));
+        }
+
+        public bool HostileArea()
+        {
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.HostilePlayersWithinRange));
+        }
+
+        public bool SelfAndTarget()
+        {
+            bool hasTarget = false, hasSelf = false;
+            foreach (OnUse oUse in _NanoData.OnUse.Values)
+            {
+                if (oUse.Type == OnUse.eOnUseTypes.AllPlayers ||
+                    oUse.Type == OnUse.eOnUseTypes.SelectedPlayers)
+                {
+                    hasTarget = true;
+                }
+
+                if (oUse.Type == OnUse.eOnUseTypes.Self ||
+                    oUse.Type == OnUse.eOnUseTypes.CriterionSelf)
+                {
+                    hasSelf = true;
+                }
+            }
+
+            return ((hasTarget) ? hasSelf : false);
+        }
+
+        public bool SelfAndTeam()
+        {
+            bool hasTeam = false, hasSelf = false;
+            foreach (OnUse oUse in _NanoData.OnUse.Values)
+            {
+                if (oUse.Type == OnUse.eOnUseTypes.Self  ||
+                    oUse.Type == OnUse.eOnUseTypes.CriterionSelf)
+                {
+                    hasTeam = true;
+                }
+
+                if (oUse.Type == OnUse.eOnUseTypes.TeamMembersNotCaster)
+                {
+                    hasSelf = true;
+                }
+            }
+
+            return ((hasTeam) ? hasSelf : false);
+        }
+
+        public Effects GetEffects(bool caster)
+        {
+            Effects retVal = new Effects();
+            
+            if (IsCastableOnPerson() || IsSelfOnly())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    for (int i = 0; i < oUse.Statistics.Count(); i++)
+                    {
+                        Interface.Data.IEffect effect = oUse.Statistics[i];
+                        retVal.Add(effect);
+                    }
+                }
+            }
+            else if (SelfAndTarget())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    if ((caster && oUse.Type == OnUse.eOnUseTypes.CriterionSelf) ||
+                        oUse.Type == OnUse.eOnUseTypes.Self || 
+                        (!caster && (oUse.Type == OnUse.eOnUseTypes.SelectedPlayers) || oUse.Type == OnUse.eOnUseTypes.AllPlayers))
+                    {
+                        for (int i = 0; i < oUse.Statistics.Count(); i++)
+                        {
+                            Interface.Data.IEffect effect = oUse.Statistics[i];
+                            retVal.Add(effect);
+                        }
+                    }
+                }
+            }
+            else if (AreaCastAll())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    if (oUse.Type == OnUse.eOnUseTypes.TeamMembersWithinRange)
+                    {
+                        for (int i = 0; i < oUse.Statistics.Count(); i++)
+                        {
+                            Interface.Data.IEffect effect = oUse.Statistics[i];
+                            retVal.Add(effect);
+                        }
+                    }
+                }
+            }
+            else if (TeamCastAll())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    for (int i = 0; i < oUse.Statistics.Count(); i++)
+                    {
+                        Interface.Data.IEffect effect = oUse.Statistics[i];
+                        retVal.Add(effect);
+                    }
+                }
+            }
+
+            return retVal;
+        }
+
+        public int GetNCU(bool caster)
+        {
+            int retVal = 0;
+
+            if (IsCastableOnPerson() || IsSelfOnly())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
+                }
+            }
+            else if (SelfAndTarget())
+            {
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    if ((caster && oUse.Type == OnUse.eOnUseTypes.CriterionSelf) ||
+                        oUse.Type == OnUse.eOnUseTypes.Self || 
+                        (!caster && (oUse.Type == OnUse.eOnUseTypes.SelectedPlayers) || oUse.Type == OnUse.eOnUseTypes.AllPlayers))
+                    {
+                        retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
+                    }
+                }
+            }
+            else if (AreaCastAll())
+            {
+                //First get all caster items
+                if(caster)         
+                    retVal = (_NanoData.NCU == 999) ? 0 : _NanoData.NCU;
+
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    if ((oUse.Type == OnUse.eOnUseTypes.TeamMembersWithinRange))
+                    {
+                        retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
+                    }
+                }
+            }
+            else if (TeamCastAll())
+            {
+                if(caster)         
+                    retVal = (_NanoData.NCU == 999) ? 0 : _NanoData.NCU;
+
+                foreach (OnUse oUse in _NanoData.OnUse.Values)
+                {
+                    if(oUse.Type == OnUse.eOnUseTypes.TeamMembers)
+                    {
+                        retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
+                    }
+                }
+            }
+
+            return retVal;
+        }
+    }
+}

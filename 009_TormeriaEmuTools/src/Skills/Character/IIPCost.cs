@@ -1,0 +1,21 @@
+using System;
+
+namespace Tormeria.EmuTools.Skills.Character
+{
+	interface IIPCost
+	{
+		event EventHandler OnRecalculateIP;
+
+		int IPCost
+		{
+			get;
+		}
+
+		int OldIPCost
+		{
+			get;
+		}
+
+		int GetAltIP();
+	}
+}
