@@ -375,7 +375,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         //called when adhoc changing
         void btnAdHoc_Click(object sender, EventArgs e)
         {
-            AdHocForm adhoc = new AdHocForm();
+            SkillAdder adhoc = new SkillAdder();
 
             for (int i = 0; i < skillEmulator.Skills.Count; i++)
             {

@@ -22,7 +22,7 @@ namespace Tormeria.EmuTools
 		/// </summary>
 		private System.ComponentModel.Container components = null;
 
-		private Effects _Effects = null;
+		private Effects _Effects = new Effects();
 
 		/// <summary>
 		/// Scroll offset restored on resize and activation; this class never changes it, so it
@@ -90,7 +90,7 @@ namespace Tormeria.EmuTools
 
 		private void TotalForm_Resize(object sender, System.EventArgs e)
 		{
-			// Before Effects is first set, this passes null to the summary control.
+			// Before Effects is first set, this passes an empty set to the summary control.
 			this.effectsSummary1.Effects = _Effects;
 			this.AutoScrollPosition = this.storedPosition;
 		}

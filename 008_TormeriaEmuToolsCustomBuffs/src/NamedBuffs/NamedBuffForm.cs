@@ -458,7 +458,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 		}
 
 		private void btnEffects_Click(object sender, System.EventArgs e) {
-			AdHocForm adhoc = new AdHocForm();
+			SkillAdder adhoc = new SkillAdder();
 			// Every skill the emulator knows is offered under its attribute name, and attributes
 			// already on the buff are listed as used.
 			for (int i = 0; i < CustomBuffPage.skillEmulator.Skills.Count; i++) {

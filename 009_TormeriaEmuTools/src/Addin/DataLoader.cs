@@ -108,7 +108,7 @@ namespace Tormeria.EmuTools.Addin
 
         public IDataItemLookup CreateObject()
         {
-            string ActivatorDirectory = System.Reflection.Assembly.GetExecutingAssembly().CodeBase.Replace("file:///", string.Empty);
+            string ActivatorDirectory = new Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath;
             ActivatorDirectory = Path.GetDirectoryName(ActivatorDirectory);
             
             IDataItemLookup lookup = (IDataItemLookup)Activator.CreateInstanceFrom(

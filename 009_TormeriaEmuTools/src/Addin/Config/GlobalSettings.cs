@@ -5,10 +5,6 @@ using Tormeria.EmuTools.Interface.Skills.Title;
 using Tormeria.EmuTools.Interface.Skills.Item;
 using System.Globalization;
 using AODB.Utilities;
-using Tormeria.EmuTools.Interface.Datum.Breed;
-using Tormeria.EmuTools.Interface.Datum.Profession;
-using Tormeria.EmuTools.Interface.Datum.Title;
-using Tormeria.EmuTools.Interface.Datum.Item;
 using Tormeria.EmuTools.Interface.Data;
 
 namespace Tormeria.EmuTools.Addin.Config

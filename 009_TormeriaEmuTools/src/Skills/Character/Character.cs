@@ -414,7 +414,7 @@ namespace Tormeria.EmuTools.Skills.Character {
 	internal class CharacterSkillBuffCollection : ICharacterSkillBuffCollection {
 		private SortedList Buffs = new SortedList();
 
-		public void Add(CharacterSkillBuff buff) {
+		public void Add(ICharacterSkillBuff buff) {
 			if (this.Buffs.ContainsKey(buff.Name)) {
 				this.Buffs[buff.Name]  = buff;
 			} else {

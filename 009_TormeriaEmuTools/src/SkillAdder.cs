@@ -15,12 +15,12 @@ using System.Windows.Forms;
 using Tormeria.EmuTools.Interface.Data;
 
 
-namespace Tormeria.EmuTools.CustomBuffs
+namespace Tormeria.EmuTools
 {
 	/// <summary>
-	/// Summary description for AdHocForm.
+	/// Summary description for SkillAdder.
 	/// </summary>
-	public class AdHocForm : System.Windows.Forms.Form
+	public class SkillAdder : System.Windows.Forms.Form
 	{
 		private System.Windows.Forms.Button btnClose;
 		private System.Windows.Forms.ListBox lstDisplayed;
@@ -43,7 +43,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 		/// </summary>
 		private System.ComponentModel.Container components = null;
 
-		public AdHocForm()
+		public SkillAdder()
 		{
 			//
 			// Required for Windows Form Designer support
@@ -176,7 +176,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.btnSearch.Text = "OK";
 			this.btnSearch.Click += new System.EventHandler(this.btnSearch_Click);
 			// 
-			// AdHocForm
+			// SkillAdder
 			// 
 			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
 			this.ClientSize = new System.Drawing.Size(439, 277);
@@ -188,7 +188,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.Controls.Add(this.btnClose);
 			this.MaximizeBox = false;
 			this.MinimizeBox = false;
-			this.Name = "AdHocForm";
+			this.Name = "SkillAdder";
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
 			this.Text = "Individual Buff Selector";

@@ -1,0 +1,125 @@
+using System;
+using System.Reflection;
+using System.Windows.Forms;
+using Tormeria.EmuTools.Interface.Addin;
+using Tormeria.EmuTools.Interface.Addin.Default;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace Tormeria.EmuTools.Tests
+{
+	/// <summary>
+	/// The program started as AoSkillEmu3.Main starts it, with the window shown, and ways to work
+	/// its controls as a user does.
+	/// </summary>
+	internal class Running : IDisposable
+	{
+		public readonly MainForm Form = new MainForm();
+		public readonly IAddinDefaultPage Page;
+		public readonly System.Collections.ArrayList Status = new System.Collections.ArrayList();
+
+		public Running()
+		{
+			Form.OnInitialiseScreen += delegate(object sender, EventArgs e) { Status.Add(sender.ToString()); };
+			AddinManager addinManager = new AddinManager(AppDomain.CurrentDomain.BaseDirectory);
+			addinManager.LoadAddins();
+			Page = addinManager.GetDefaultPage();
+			Form.AddDefaultPage(Page);
+			IAddinPage addin;
+			while ((addin = addinManager.NextAddin()) != null)
+				Form.AddPage(addin);
+			Form.Show();
+			Application.DoEvents();
+		}
+
+		public T Find<T>(string name) where T : Control
+		{
+			return (T)Form.Controls.Find(name, true)[0];
+		}
+
+		public string Text(string label)
+		{
+			return Find<Label>(label).Text;
+		}
+
+		public int Value(string selector)
+		{
+			return int.Parse(Find<ItemSelectEx>(selector).Controls.Find("txtData", true)[0].Text);
+		}
+
+		public MenuItem Menu(params string[] path)
+		{
+			Menu menu = Form.Menu;
+			foreach (string text in path)
+			{
+				MenuItem found = null;
+				foreach (MenuItem item in menu.MenuItems)
+					if (item.Text == text)
+						found = item;
+				Assert.True(found != null, "no menu item " + text);
+				menu = found;
+			}
+			return (MenuItem)menu;
+		}
+
+		public static void Press(ItemSelectEx selector, string button, int times)
+		{
+			Control btn = selector.Controls.Find(button, true)[0];
+			for (int i = 0; i < times; i++)
+			{
+				MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0);
+				Call(btn, "OnMouseDown", e);
+				Call(btn, "OnMouseUp", e);
+			}
+		}
+
+		public static object Call(object target, string method, params object[] args)
+		{
+			Type type = target.GetType();
+			while (type.GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.DeclaredOnly) == null)
+				type = type.BaseType;
+			return type.GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.DeclaredOnly).Invoke(target, args);
+		}
+
+		public static object Field(object target, string name)
+		{
+			Type type = target.GetType();
+			while (type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public) == null)
+				type = type.BaseType;
+			return type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(target);
+		}
+
+		public string InfoText
+		{
+			get { return (string)Field(Field(Find<InfoPane>("infoPane"), "innerInfoPane1"), "drawText"); }
+		}
+
+		/// <summary>Answers the next modal dialog of type T once it is shown.</summary>
+		public static void WhenShown<T>(Action<T> answer) where T : Form
+		{
+			Timer timer = new Timer();
+			timer.Interval = 50;
+			timer.Tick += delegate(object sender, EventArgs e)
+			{
+				foreach (Form open in Application.OpenForms)
+				{
+					if (open is T && open.Visible)
+					{
+						timer.Stop();
+						answer((T)open);
+						return;
+					}
+				}
+			};
+			timer.Start();
+		}
+
+		public void Dispose()
+		{
+			foreach (Form open in new System.Collections.ArrayList(Application.OpenForms))
+				open.Close();
+			Form.Dispose();
+		}
+	}
+}
