@@ -25,7 +25,7 @@ namespace Tormeria.EmuTools.Perks
 			// Required for Windows Form Designer support
 			//
 			InitializeComponent();
-            checkBox1.CheckStateChanged += new EventHandler(checkBox1_CheckStateChanged);
+            checkBox1.CheckedChanged += new EventHandler(checkBox1_CheckStateChanged);
             checkBox1.GotFocus += new EventHandler(checkBox1_GotFocus);
             checkBox1.LostFocus += new EventHandler(checkBox1_LostFocus);
 		}

@@ -133,6 +133,7 @@ namespace Tormeria.EmuTools.Perks
 
             perkPoints = new PerkPointsCalculator();
             perkPoints.OnPointsChange += new EventHandler(perkPoints_OnPointsChange);
+            perkPoints.SetLevel(int.Parse(QL.Value.ToString()));
 
             ListItem item = new ListItem("General", -1);
             GetDisplay().cbProfession.Items.Add(item);

@@ -16,7 +16,7 @@ namespace Tormeria.EmuTools.AIPerks
 		{
 			// This call is required by the Windows.Forms Designer.
 			InitializeComponent();			
-            checkBox1.CheckStateChanged +=new EventHandler(checkBox1_CheckStateChanged);
+            checkBox1.CheckedChanged +=new EventHandler(checkBox1_CheckStateChanged);
 			checkBox1.GotFocus +=new EventHandler(checkBox1_GotFocus);
 			checkBox1.LostFocus +=new EventHandler(checkBox1_LostFocus);
         }

@@ -163,13 +163,13 @@ namespace Tormeria.EmuTools.AIPerks
 			GetDisplay().cbBreed.SelectedIndex = 0;
 			GetDisplay().cbProfession.SelectedIndex = 0;
 
-			Character_OnProfessionChanged(this, null);
-			Character_OnLevelChanged(this, null);
-			Character_OnBreedChanged(this, null);
 			GetDisplay().cbProfession.SelectedIndexChanged +=new EventHandler(cbProfession_SelectedIndexChanged);
 			GetDisplay().cbBreed.SelectedIndexChanged +=new EventHandler(cbBreed_SelectedIndexChanged);
 			GetDisplay().tabSetup.SelectedIndexChanged +=new EventHandler(tabSetup_SelectedIndexChanged);
 			RefreshPerks();
+			Character_OnProfessionChanged(this, null);
+			Character_OnLevelChanged(this, null);
+			Character_OnBreedChanged(this, null);
 			initialised = true;
 		}
 		#region OnDataChanged

@@ -8,26 +8,16 @@ namespace Tormeria.EmuTools.Tests
 {
 	public class CharacterPageTests
 	{
-		private static void Choose(ComboBox combo, string text)
-		{
-			combo.SelectedIndex = combo.FindStringExact(text);
-		}
-
-		private static void SetLevel(Running program, int level)
-		{
-			Control text = program.Find<ItemSelectEx>("selLevel").Controls.Find("txtData", true)[0];
-			text.Text = level.ToString();
-			Running.Call(text, "OnLeave", EventArgs.Empty);
-		}
-
 		[Fact]
 		public void Start_ShowsSplashStatusThenCharacterTabAndMenu()
 		{
 			using (Running program = new Running())
 			{
-				Assert.Equal(new object[] { "Loading Character..." }, program.Status.ToArray());
+				Assert.Equal(new object[] { "Loading Character...", "Loading Perks...", "Loading AI Perks..." }, program.Status.ToArray());
 				TabControl tabs = program.Find<TabControl>("tabPages");
 				Assert.Equal("Character", tabs.TabPages[0].Text);
+				Assert.Equal("Perks", tabs.TabPages[1].Text);
+				Assert.Equal("AI Perks", tabs.TabPages[2].Text);
 				MenuItem menu = program.Menu("Character");
 				string[] items = new string[menu.MenuItems.Count];
 				for (int i = 0; i < items.Length; i++)
@@ -45,9 +35,9 @@ namespace Tormeria.EmuTools.Tests
 			{
 				Assert.Equal("Life: 38", program.Text("lblLife"));
 				Assert.Equal("Nano: 28", program.Text("lblNano"));
-				Choose(program.Find<ComboBox>("cbBreeds"), "Nanomage");
-				Choose(program.Find<ComboBox>("cbProfessions"), "Doctor");
-				SetLevel(program, 15);
+				Running.Choose(program.Find<ComboBox>("cbBreeds"), "Nanomage");
+				Running.Choose(program.Find<ComboBox>("cbProfessions"), "Doctor");
+				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 15);
 
 				Assert.Equal("IP: 61500", program.Text("lblIP"));
 				Assert.Equal("Title lvl: 2", program.Text("lblTitleLevel"));
@@ -188,9 +178,9 @@ namespace Tormeria.EmuTools.Tests
 			XmlDocument saved;
 			using (Running program = new Running())
 			{
-				Choose(program.Find<ComboBox>("cbBreeds"), "Atrox");
-				Choose(program.Find<ComboBox>("cbProfessions"), "Martial Artist");
-				SetLevel(program, 10);
+				Running.Choose(program.Find<ComboBox>("cbBreeds"), "Atrox");
+				Running.Choose(program.Find<ComboBox>("cbProfessions"), "Martial Artist");
+				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 10);
 				SetMySkills(program, "Brawl");
 				Running.Press(program.Find<ItemSelectEx>("selStrength"), "btnRight", 2);
 				Running.Press(Selector(program, "Brawl"), "btnRight", 3);
@@ -246,14 +236,14 @@ namespace Tormeria.EmuTools.Tests
 				Effects buffs = new Effects();
 				buffs.Add(new Effect(1, 100));
 				buffs.Add(new Effect(16, 5));
-				program.Page.UpdateBuffs(buffs, "Perks");
+				program.Page.UpdateBuffs(buffs, "Test");
 				Assert.Equal("Life: 138", program.Text("lblLife"));
 				Assert.Equal(11, program.Value("selStrength"));
 				Interface.Data.IEffects total = (Interface.Data.IEffects)Running.Field(program.Find<Control>("effectsSummary1").Controls[0], "effects");
 				Assert.Equal(138, total.GetByID(1).Value);
 				Assert.Equal(11, total.GetByID(16).Value);
 
-				program.Page.UpdateBuffs(new Effects(), "Perks");
+				program.Page.UpdateBuffs(new Effects(), "Test");
 				Assert.Equal("Life: 38", program.Text("lblLife"));
 				Assert.Equal(6, program.Value("selStrength"));
 			}

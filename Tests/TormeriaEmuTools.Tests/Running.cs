@@ -18,6 +18,7 @@ namespace Tormeria.EmuTools.Tests
 		public readonly MainForm Form = new MainForm();
 		public readonly IAddinDefaultPage Page;
 		public readonly System.Collections.ArrayList Status = new System.Collections.ArrayList();
+		public readonly System.Collections.Hashtable Addins = new System.Collections.Hashtable();
 
 		public Running()
 		{
@@ -28,14 +29,32 @@ namespace Tormeria.EmuTools.Tests
 			Form.AddDefaultPage(Page);
 			IAddinPage addin;
 			while ((addin = addinManager.NextAddin()) != null)
+			{
 				Form.AddPage(addin);
+				Addins[addin.Title] = addin;
+			}
 			Form.Show();
 			Application.DoEvents();
 		}
 
 		public T Find<T>(string name) where T : Control
 		{
-			return (T)Form.Controls.Find(name, true)[0];
+			return Find<T>(Form, name);
+		}
+
+		public static T Find<T>(Control scope, string name) where T : Control
+		{
+			return (T)scope.Controls.Find(name, true)[0];
+		}
+
+		/// <summary>The tab of the page with this title, made the current one.</summary>
+		public TabPage Tab(string title)
+		{
+			TabControl tabs = Find<TabControl>("tabPages");
+			foreach (TabPage tab in tabs.TabPages)
+				if (tab.Text == title)
+					tabs.SelectedTab = tab;
+			return tabs.SelectedTab;
 		}
 
 		public string Text(string label)
@@ -61,6 +80,19 @@ namespace Tormeria.EmuTools.Tests
 				menu = found;
 			}
 			return (MenuItem)menu;
+		}
+
+		public static void Choose(ComboBox combo, string text)
+		{
+			combo.SelectedIndex = combo.FindStringExact(text);
+		}
+
+		/// <summary>Types a value into a selector and leaves it.</summary>
+		public static void Enter(ItemSelectEx selector, int value)
+		{
+			Control text = selector.Controls.Find("txtData", true)[0];
+			text.Text = value.ToString();
+			Call(text, "OnLeave", EventArgs.Empty);
 		}
 
 		public static void Press(ItemSelectEx selector, string button, int times)

@@ -1,10 +1,21 @@
+using System;
 using System.Collections;
+using Tormeria.EmuTools.Interface.Index;
 
 namespace Tormeria.EmuTools.Interface.Data
 {
 	public interface IDataItemLookup
 	{
 		void Initialise(string dataDirectory);
+		IDataItems FindItems(string name, IEffects effects, IRequirements requirements, string slot);
+		IDataItems FindItems(IEffects effects, IRequirements requirements, string slot);
+		event EventHandler OnParseItem;
+		IIndexItems IndexItems { get; }
+		bool PreLoaded { get; }
+		IDataItems DataItems { get; }
+		void PreLoadFile();
+		IDataItem FindItem(string name);
+		IInterpolater GetInterpolater();
 	}
 
 	public interface IDataItems
