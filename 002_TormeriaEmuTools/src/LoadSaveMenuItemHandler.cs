@@ -88,7 +88,11 @@ namespace Tormeria.EmuTools {
         {
             string itemId = saveData.CurrentItemID;
             if (itemId != String.Empty) {
-                System.Diagnostics.Process.Start("http://www.aodb.info/showitem.asp?"+itemId);
+                // Mono opens no address through the shell: it is handed to xdg-open there.
+                if (Environment.OSVersion.Platform == PlatformID.Unix)
+                    System.Diagnostics.Process.Start("xdg-open", "\"http://www.aodb.info/showitem.asp?"+itemId+"\"");
+                else
+                    System.Diagnostics.Process.Start("http://www.aodb.info/showitem.asp?"+itemId);
             }
         }
     }

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using Tormeria.EmuTools.Interface.Data;
 using Tormeria.EmuTools.Interface.Addin;
 using Tormeria.EmuTools.Data.Generic;
+using Tormeria.EmuTools.Equipment;
 
 namespace Tormeria.EmuTools.Armor
 {
@@ -162,6 +163,7 @@ namespace Tormeria.EmuTools.Armor
 			GetDisplay().tabArmor.SelectedIndexChanged += new EventHandler(tabArmor_SelectedIndexChanged);
 			GetDisplay().btnSearch.Click += new EventHandler(btnSearch_Click);
 			GetDisplay().btnDetailed.Click += new EventHandler(btnDetailed_Click);
+			GetDisplay().btnWeaponSearch.Visible = false;
 			initialised = true;
 		}
 

@@ -388,7 +388,7 @@ namespace Tormeria.EmuTools.Equipment
 		/// </summary>
 		/// <param name="startsWith">Item starts with.</param>
 		/// <param name="contains">Item contains any of these strings.</param>
-		public void Find(string startsWith, string[] contains)
+		public void Find(string startsWith, params string[] contains)
 		{
 			bool pass = false;
 			foreach (ListItemString li in cbItems.Items)
