@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using SkillEmuValueSelect;
 using Tormeria.EmuTools.Interface.Data;
 using Tormeria.EmuTools.Interface.Addin;
 

@@ -11,10 +11,8 @@ namespace Tormeria.EmuTools.CustomBuffs
 
     using Tormeria.EmuTools;
     using Tormeria.EmuTools.Interface.Addin;
-    using Tormeria.EmuTools.Interface.Skills.Group;
     using Tormeria.EmuTools.Interface.Skills.Item;
     using Tormeria.EmuTools.Interface.Data;
-    using Tormeria.EmuTools.Interface.Skills.Attribute;
     using Tormeria.EmuTools.Data.Nano;
     using Tormeria.EmuTools.CustomBuffs.NamedBuffs;
     #endregion

@@ -1,5 +1,4 @@
 using System;
-using SkillEmuValueSelect;
 using Tormeria.EmuTools.Interface.Addin;
 using Tormeria.EmuTools.Interface.Data;
 

@@ -17,7 +17,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         {
             foreach (OnUse oUse in _NanoData.OnUse.Values)
             {
-                if (oUse.Type != OnUse.eOnUseTypes.Self && oUse.Type != OnUse.eOnUseTypes.CriterionSelf)
+                if (oUse.Type != OnUse.eOnUseTypes.SelfModify && oUse.Type != OnUse.eOnUseTypes.SelfCastNano)
                      return false;
             }
 
@@ -28,7 +28,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         {
             foreach (OnUse oUse in _NanoData.OnUse.Values)
             {
-                if (oUse.Type != OnUse.eOnUseTypes.AllPlayers && oUse.Type != OnUse.eOnUseTypes.SelectedPlayers)
+                if (oUse.Type != OnUse.eOnUseTypes.TargetCastNano && oUse.Type != OnUse.eOnUseTypes.TargetModify)
                     return false;
             }
 
@@ -42,27 +42,27 @@ namespace Tormeria.EmuTools.CustomBuffs
 
         public bool TeamCastAll()
         {
-            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembers));
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamNanoAll));
         }
 
         public bool AreaCastAll()
         {
-            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersWithinRange));
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.AreaNanoAll));
         }
 
         public bool TeamCastNotSelf()
         {
-            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersNotCaster));
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamNanoNotSelf));
         }
 
         public bool AreaCastNotSelf()
         {
-            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.TeamMembersWithinRangeNotCaster));
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.AreaNanoNotSelf));
         }
 
         public bool HostileArea()
         {
-            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.HostilePlayersWithinRange));
+            return (_NanoData.OnUse.Count == 1 && _NanoData.OnUse.ContainsKey(OnUse.eOnUseTypes.HostileArea));
         }
 
         public bool SelfAndTarget()
@@ -70,14 +70,14 @@ namespace Tormeria.EmuTools.CustomBuffs
             bool hasTarget = false, hasSelf = false;
             foreach (OnUse oUse in _NanoData.OnUse.Values)
             {
-                if (oUse.Type == OnUse.eOnUseTypes.AllPlayers ||
-                    oUse.Type == OnUse.eOnUseTypes.SelectedPlayers)
+                if (oUse.Type == OnUse.eOnUseTypes.TargetCastNano ||
+                    oUse.Type == OnUse.eOnUseTypes.TargetModify)
                 {
                     hasTarget = true;
                 }
 
-                if (oUse.Type == OnUse.eOnUseTypes.Self ||
-                    oUse.Type == OnUse.eOnUseTypes.CriterionSelf)
+                if (oUse.Type == OnUse.eOnUseTypes.SelfModify ||
+                    oUse.Type == OnUse.eOnUseTypes.SelfCastNano)
                 {
                     hasSelf = true;
                 }
@@ -91,13 +91,13 @@ namespace Tormeria.EmuTools.CustomBuffs
             bool hasTeam = false, hasSelf = false;
             foreach (OnUse oUse in _NanoData.OnUse.Values)
             {
-                if (oUse.Type == OnUse.eOnUseTypes.Self  ||
-                    oUse.Type == OnUse.eOnUseTypes.CriterionSelf)
+                if (oUse.Type == OnUse.eOnUseTypes.SelfModify  ||
+                    oUse.Type == OnUse.eOnUseTypes.SelfCastNano)
                 {
                     hasTeam = true;
                 }
 
-                if (oUse.Type == OnUse.eOnUseTypes.TeamMembersNotCaster)
+                if (oUse.Type == OnUse.eOnUseTypes.TeamNanoNotSelf)
                 {
                     hasSelf = true;
                 }
@@ -125,9 +125,9 @@ namespace Tormeria.EmuTools.CustomBuffs
             {
                 foreach (OnUse oUse in _NanoData.OnUse.Values)
                 {
-                    if ((caster && oUse.Type == OnUse.eOnUseTypes.CriterionSelf) ||
-                        oUse.Type == OnUse.eOnUseTypes.Self || 
-                        (!caster && (oUse.Type == OnUse.eOnUseTypes.SelectedPlayers) || oUse.Type == OnUse.eOnUseTypes.AllPlayers))
+                    if ((caster && (oUse.Type == OnUse.eOnUseTypes.SelfCastNano ||
+                        oUse.Type == OnUse.eOnUseTypes.SelfModify)) || 
+                        (!caster && (oUse.Type == OnUse.eOnUseTypes.TargetModify || oUse.Type == OnUse.eOnUseTypes.TargetCastNano)))
                     {
                         for (int i = 0; i < oUse.Statistics.Count(); i++)
                         {
@@ -141,7 +141,7 @@ namespace Tormeria.EmuTools.CustomBuffs
             {
                 foreach (OnUse oUse in _NanoData.OnUse.Values)
                 {
-                    if (oUse.Type == OnUse.eOnUseTypes.TeamMembersWithinRange)
+                    if (oUse.Type == OnUse.eOnUseTypes.AreaNanoAll)
                     {
                         for (int i = 0; i < oUse.Statistics.Count(); i++)
                         {
@@ -181,9 +181,9 @@ namespace Tormeria.EmuTools.CustomBuffs
             {
                 foreach (OnUse oUse in _NanoData.OnUse.Values)
                 {
-                    if ((caster && oUse.Type == OnUse.eOnUseTypes.CriterionSelf) ||
-                        oUse.Type == OnUse.eOnUseTypes.Self || 
-                        (!caster && (oUse.Type == OnUse.eOnUseTypes.SelectedPlayers) || oUse.Type == OnUse.eOnUseTypes.AllPlayers))
+                    if ((caster && (oUse.Type == OnUse.eOnUseTypes.SelfCastNano ||
+                        oUse.Type == OnUse.eOnUseTypes.SelfModify)) || 
+                        (!caster && (oUse.Type == OnUse.eOnUseTypes.TargetModify || oUse.Type == OnUse.eOnUseTypes.TargetCastNano)))
                     {
                         retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
                     }
@@ -197,7 +197,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 
                 foreach (OnUse oUse in _NanoData.OnUse.Values)
                 {
-                    if ((oUse.Type == OnUse.eOnUseTypes.TeamMembersWithinRange))
+                    if ((oUse.Type == OnUse.eOnUseTypes.AreaNanoAll))
                     {
                         retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
                     }
@@ -210,7 +210,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 
                 foreach (OnUse oUse in _NanoData.OnUse.Values)
                 {
-                    if(oUse.Type == OnUse.eOnUseTypes.TeamMembers)
+                    if(oUse.Type == OnUse.eOnUseTypes.TeamNanoAll)
                     {
                         retVal += (oUse.NCU == 999) ? 0 : oUse.NCU;
                     }

@@ -3,9 +3,6 @@ using System.Collections;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using Tormeria.EmuTools.ValueSelect;
-using Tormeria.EmuTools.DataItem;
-using Tormeria.EmuTools.SkillItem;
 
 namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 {

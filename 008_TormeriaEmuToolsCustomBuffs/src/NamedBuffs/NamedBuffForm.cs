@@ -13,15 +13,10 @@ using System.Collections;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using Tormeria.EmuTools.NanoDataEx;
-using Tormeria.EmuTools.ValueSelect;
-using Tormeria.EmuTools.ItemEffectsFramework;
-using Tormeria.EmuTools.Common;
 using Tormeria.EmuTools.Interface;
 using Tormeria.EmuTools.Interface.Data;
 using Tormeria.EmuTools.Interface.Skills;
 using Tormeria.EmuTools.Interface.Skills.Item;
-using SkillEmu;
 
 
 namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
@@ -37,7 +32,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 		private System.Windows.Forms.TextBox txtFilename;
 		private System.Windows.Forms.Button btnSave;
 		private System.Windows.Forms.Button btnAdd;
-		private Tormeria.EmuTools.ValueSelect.ItemSelectPane itemEffects;
+		private Tormeria.EmuTools.ItemSelectPane itemEffects;
 		private System.Windows.Forms.Button btnCancel;
 		private System.Windows.Forms.Button btnEffects;
 
@@ -52,7 +47,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 		this.btnClose = new System.Windows.Forms.Button();
 		this.grpEffects = new System.Windows.Forms.GroupBox();
 		this.btnEffects = new System.Windows.Forms.Button();
-		this.itemEffects = new Tormeria.EmuTools.ValueSelect.ItemSelectPane();
+		this.itemEffects = new Tormeria.EmuTools.ItemSelectPane();
 		this.btnSave = new System.Windows.Forms.Button();
 		this.btnAdd = new System.Windows.Forms.Button();
 		this.btnCancel = new System.Windows.Forms.Button();
@@ -306,7 +301,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 			txtName.Text = buff.Name;
 			manipulator.Clear();
 			for (int i = 0; i < buff.Effects.Count(); i++) {
-				QuickLib.Manipulate.QLManipulator manip = new QuickLib.Manipulate.QLManipulator();
+				QLManipulator manip = new QLManipulator();
 				manip.Name = CustomBuffPage.Lookup.AttributeName(buff.Effects[i].ID);
 				// Every effect gets a fixed range of -2000 to 2000; because manipulators are keyed
 				// by attribute name, two effects on the same attribute would make SortedList.Add
@@ -323,7 +318,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 
 		private void Render() {
 			itemEffects.Clear();
-			foreach (QuickLib.Manipulate.QLManipulator manip in manipulator.Values) {
+			foreach (QLManipulator manip in manipulator.Values) {
 				itemEffects.Add(manip, true);
 			}
 			itemEffects.MinMax = false;
@@ -397,9 +392,11 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 						// as delete then add, so the list and host hold the buff under its new
 						// name.
 						if ((txtName.Text != buff.Name)) {
-							// Name of buff has changed.
-							DeleteBuff();
+							// Name of buff has changed. The renamed buff is built before the old
+							// one is deleted, because the delete clears the form.
+							CustomNamedBuff old = buff;
 							SaveBuff();
+							DeleteBuff(old);
 							AddNew();
 						}
 						else {
@@ -417,9 +414,9 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 			}
 		}
 
-		private void DeleteBuff() {
+		private void DeleteBuff(CustomNamedBuff buff) {
 			if (OnDeleteBuff != null) {
-				OnDeleteBuff(this.buff, new System.EventArgs());
+				OnDeleteBuff(buff, new System.EventArgs());
 			}
 			lstBuffs.Items.RemoveAt(lstBuffs.FindStringExact(buff.Name));
 		}
@@ -449,7 +446,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 			CustomNamedBuff cnb = new CustomNamedBuff();
 			cnb.Name = txtName.Text;
 			cnb.Filename = txtFilename.Text;
-			foreach (QuickLib.Manipulate.QLManipulator manip in manipulator.Values) {
+			foreach (QLManipulator manip in manipulator.Values) {
 				// The value passes through its string form to int.Parse, so text that is not an
 				// integer throws FormatException, which btnSave_Click catches.
 				cnb.Effects.Add(new Effect(CustomBuffPage.Lookup.AttributeNum(manip.Name), int.Parse(manip.Value.ToString())));
@@ -478,7 +475,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 						sl.Add(li.Name, manipulator[li.Name]);
 					}
 					else {
-						QuickLib.Manipulate.QLManipulator qlm = new QuickLib.Manipulate.QLManipulator();
+						QLManipulator qlm = new QLManipulator();
 						qlm.min = -2000;
 						qlm.max = 2000;
 						qlm.Value = 0;
@@ -507,7 +504,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 		}
 
 		private void btnDelete_Click(object sender, System.EventArgs e) {
-			DeleteBuff();
+			DeleteBuff(buff);
 			// The deleted buff has nothing left to save, so the close prompt is suppressed.
 			dataChanged = false; 
 			SetEdit(EnumEditBuffType.None);
