@@ -2,9 +2,7 @@ using System;
 using System.Collections;
 using System.Windows.Forms;
 
-using Tormeria.EmuTools.Data;
 using Tormeria.EmuTools.Interface.Data;
-using Tormeria.EmuTools.Interface.Item;
 
 namespace Tormeria.EmuTools.Implants
 {

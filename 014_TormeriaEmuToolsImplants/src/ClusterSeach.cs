@@ -10,8 +10,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Collections;
 
-using AODBEditor.Tools.Adding;
-using AODBEditor.Forms.ValueEntries;
 
 namespace Tormeria.EmuTools.Implants
 {

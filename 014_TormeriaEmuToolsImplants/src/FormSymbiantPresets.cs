@@ -6,10 +6,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using AODBEditor.Forms.ValueEntries; // ItemSelectEx
-using AODBEditor.Tools.Other; //RefDataTypes
-using AODBEditor.Tools.Manipulating; // QLManipulator
-using AODBEditor.Tools.Other.KeyStuff;
 
 namespace Tormeria.EmuTools.Implants
 {
@@ -61,7 +57,7 @@ namespace Tormeria.EmuTools.Implants
 		private void InitializeComponent()
 		{
 			this.cbSymbiants = new System.Windows.Forms.ComboBox();
-			this.sel = new AODBEditor.Forms.ValueEntries.ItemSelectEx();
+			this.sel = new ItemSelectEx();
 			this.btnApply = new System.Windows.Forms.Button();
 			this.btnClose = new System.Windows.Forms.Button();
 			this.SuspendLayout();

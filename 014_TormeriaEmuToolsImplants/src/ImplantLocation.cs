@@ -374,6 +374,8 @@ namespace Tormeria.EmuTools.Implants
 				}
 				else
 				{
+					// The refresh drops the selections under Mono, so they are put back after it.
+					int shiny = cbShiny.SelectedIndex, bright = cbBright.SelectedIndex, faded = cbFaded.SelectedIndex;
 					BindingManagerBase bm = this.cbShiny.BindingContext[clusterSlot.Shiny.Values];
 					CurrencyManager manager = bm as CurrencyManager;
 					if (manager != null)
@@ -392,6 +394,9 @@ namespace Tormeria.EmuTools.Implants
 					{
 						manager.Refresh();
 					}
+					cbShiny.SelectedIndex = shiny;
+					cbBright.SelectedIndex = bright;
+					cbFaded.SelectedIndex = faded;
 				}
 			}
 
@@ -654,19 +659,6 @@ namespace Tormeria.EmuTools.Implants
 			BuffChange();
 		}
 
-		/// <summary>
-		/// Displays the current requirements
-		/// </summary>
-		private void btnRequirements_Click(object sender, System.EventArgs e)
-		{
-			if (SymbiantItem != null)
-			{
-				ReqViewForm view = new ReqViewForm();
-				view.Requirements = SymbiantItem.QLs[0].Requirements;
-				view.Caption = this.SymbiantItem.Name;
-				view.ShowDialog(this);
-			}
-		}
 		#endregion
 
 		/// <summary>

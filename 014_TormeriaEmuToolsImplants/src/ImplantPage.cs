@@ -36,7 +36,10 @@ namespace Tormeria.EmuTools.Implants
 		}
 		public void Clear()
 		{
-			
+			foreach(ImplantLocation loc in GetView().ImplantLocations.Values)
+			{
+				loc.Clear();
+			}
 		}
 		public XmlDocument SaveData()
 		{
@@ -357,6 +360,14 @@ namespace Tormeria.EmuTools.Implants
 			render = render.Replace("{2}", Path.Combine(implantDir, "render.xsl"));
 
 			dataPath = Path.Combine(Path.GetTempPath(), "ShoppingList.xml");
+			StreamWriter writer = new StreamWriter(dataPath);
+			writer.Write(render);
+			writer.Close();
+			// Mono opens no file through the shell: it is handed to xdg-open there.
+			if (Environment.OSVersion.Platform == PlatformID.Unix)
+				System.Diagnostics.Process.Start("xdg-open", "\"" + dataPath + "\"");
+			else
+				System.Diagnostics.Process.Start(dataPath);
 		}
 		#endregion
 

@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using Tormeria.EmuTools.Interface.Item;
 
 namespace Tormeria.EmuTools.Implants
 {

@@ -13,7 +13,7 @@ namespace Tormeria.EmuTools.Tests
 		{
 			using (Running program = new Running())
 			{
-				Assert.Equal(new object[] { "Loading Character...", "Loading Perks...", "Loading AI Perks...", "Loading Armor...", "Loading Utilities...", "Loading Buffs..." }, program.Status.ToArray());
+				Assert.Equal(new object[] { "Loading Character...", "Loading Perks...", "Loading AI Perks...", "Loading Armor...", "Loading Utilities...", "Loading Buffs...", "Loading Implants..." }, program.Status.ToArray());
 				TabControl tabs = program.Find<TabControl>("tabPages");
 				Assert.Equal("Character", tabs.TabPages[0].Text);
 				Assert.Equal("Perks", tabs.TabPages[1].Text);
