@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using System.Windows.Forms;
 using System.Xml;
 using Tormeria.EmuTools.Armor;
@@ -252,30 +251,13 @@ namespace Tormeria.EmuTools.Tests
 		[Fact]
 		public void ViewItemWithAODB_HandsTheFocusedItemsAddressToTheBrowser()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-			Directory.CreateDirectory(folder);
-			string opened = Path.Combine(folder, "opened");
-			File.WriteAllText(Path.Combine(folder, "xdg-open"), "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
-			System.Diagnostics.Process.Start("chmod", "+x " + Path.Combine(folder, "xdg-open")).WaitForExit();
-			string path = Environment.GetEnvironmentVariable("PATH");
-			Environment.SetEnvironmentVariable("PATH", folder + ":" + path);
-			try
+			using (Running program = new Running())
 			{
-				using (Running program = new Running())
-				{
-					TabPage page = program.Tab("Armor");
-					Choose(Slot(page, "Head"), "Carbonum Armor Helmet", 120);
-					Running.Call(Slot(page, "Head"), "OnGotFocus", EventArgs.Empty);
-					program.Menu("Armor", "View", "Item with AODB").PerformClick();
-					for (int i = 0; i < 50 && !File.Exists(opened); i++)
-						System.Threading.Thread.Sleep(100);
-					Assert.Equal("http://www.aodb.info/showitem.asp?LowID=250001&HiID=250002&QL=120", File.ReadAllText(opened).Trim());
-				}
-			}
-			finally
-			{
-				Environment.SetEnvironmentVariable("PATH", path);
-				Directory.Delete(folder, true);
+				TabPage page = program.Tab("Armor");
+				Choose(Slot(page, "Head"), "Carbonum Armor Helmet", 120);
+				Running.Call(Slot(page, "Head"), "OnGotFocus", EventArgs.Empty);
+				string address = Running.Opened(delegate { program.Menu("Armor", "View", "Item with AODB").PerformClick(); });
+				Assert.Equal("http://www.aodb.info/showitem.asp?LowID=250001&HiID=250002&QL=120", address);
 			}
 		}
 	}

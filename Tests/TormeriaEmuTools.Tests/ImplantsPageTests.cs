@@ -155,42 +155,24 @@ namespace Tormeria.EmuTools.Tests
 		[Fact]
 		public void PrintShoppingList_WritesTheListNamingTheClusters_AndHandsItToTheBrowser()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-			Directory.CreateDirectory(folder);
-			string opened = Path.Combine(folder, "opened");
-			File.WriteAllText(Path.Combine(folder, "xdg-open"), "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
-			System.Diagnostics.Process.Start("chmod", "+x " + Path.Combine(folder, "xdg-open")).WaitForExit();
-			string path = Environment.GetEnvironmentVariable("PATH");
-			Environment.SetEnvironmentVariable("PATH", folder + ":" + path);
-			try
+			using (Running program = new Running())
 			{
-				using (Running program = new Running())
-				{
-					TabPage page = program.Tab("Implants");
-					Cluster(page, "Head", "Treatment", null, "Rifle", 120);
-					Cluster(page, "Feet", "NanoResist", "DodgeRanged", null, 80);
-					Running.Find<Button>(page, "btnShppingList").PerformClick();
-					for (int i = 0; i < 50 && !File.Exists(opened); i++)
-						System.Threading.Thread.Sleep(100);
-					string list = File.ReadAllText(opened).Trim();
-					Assert.Equal(Path.Combine(Path.GetTempPath(), "ShoppingList.xml"), list);
+				TabPage page = program.Tab("Implants");
+				Cluster(page, "Head", "Treatment", null, "Rifle", 120);
+				Cluster(page, "Feet", "NanoResist", "DodgeRanged", null, 80);
+				string list = Running.Opened(delegate { Running.Find<Button>(page, "btnShppingList").PerformClick(); });
+				Assert.Equal(Path.Combine(Path.GetTempPath(), "ShoppingList.xml"), list);
 
-					XmlDocument doc = new XmlDocument();
-					doc.Load(list);
-					XslCompiledTransform render = new XslCompiledTransform();
-					render.Load(doc.SelectSingleNode("/processing-instruction('xml-stylesheet')").Value.Split('"')[3], new XsltSettings(true, false), new XmlUrlResolver());
-					StringWriter html = new StringWriter();
-					render.Transform(doc, null, html);
-					Assert.Contains("<td>Head</td><td>Treatment</td><td>shiny</td><td>120</td>", html.ToString());
-					Assert.Contains("<td>Head</td><td>Rifle</td><td>faded</td><td>120</td>", html.ToString());
-					Assert.Contains("<td>Feet</td><td>DodgeRanged</td><td>bright</td><td>80</td>", html.ToString());
-					Assert.DoesNotContain("<td>Eye</td>", html.ToString());
-				}
-			}
-			finally
-			{
-				Environment.SetEnvironmentVariable("PATH", path);
-				Directory.Delete(folder, true);
+				XmlDocument doc = new XmlDocument();
+				doc.Load(list);
+				XslCompiledTransform render = new XslCompiledTransform();
+				render.Load(doc.SelectSingleNode("/processing-instruction('xml-stylesheet')").Value.Split('"')[3], new XsltSettings(true, false), new XmlUrlResolver());
+				StringWriter html = new StringWriter();
+				render.Transform(doc, null, html);
+				Assert.Contains("<td>Head</td><td>Treatment</td><td>shiny</td><td>120</td>", html.ToString());
+				Assert.Contains("<td>Head</td><td>Rifle</td><td>faded</td><td>120</td>", html.ToString());
+				Assert.Contains("<td>Feet</td><td>DodgeRanged</td><td>bright</td><td>80</td>", html.ToString());
+				Assert.DoesNotContain("<td>Eye</td>", html.ToString());
 			}
 		}
 

@@ -147,6 +147,33 @@ namespace Tormeria.EmuTools.Tests
 			timer.Start();
 		}
 
+		/// <summary>
+		/// Runs the action with a browser first on the PATH that notes the address it is given,
+		/// and returns that address.
+		/// </summary>
+		public static string Opened(Action action)
+		{
+			string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName());
+			System.IO.Directory.CreateDirectory(folder);
+			string opened = System.IO.Path.Combine(folder, "opened");
+			System.IO.File.WriteAllText(System.IO.Path.Combine(folder, "xdg-open"), "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
+			System.Diagnostics.Process.Start("chmod", "+x " + System.IO.Path.Combine(folder, "xdg-open")).WaitForExit();
+			string path = Environment.GetEnvironmentVariable("PATH");
+			Environment.SetEnvironmentVariable("PATH", folder + ":" + path);
+			try
+			{
+				action();
+				for (int i = 0; i < 50 && !System.IO.File.Exists(opened); i++)
+					System.Threading.Thread.Sleep(100);
+				return System.IO.File.ReadAllText(opened).Trim();
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("PATH", path);
+				System.IO.Directory.Delete(folder, true);
+			}
+		}
+
 		public void Dispose()
 		{
 			foreach (Form open in new System.Collections.ArrayList(Application.OpenForms))
