@@ -256,9 +256,9 @@ namespace Tormeria.EmuTools.Skills.Tools
 			}
 
 
-			// Target size per column in TotalCount units, using integer division: 11 lines over 2
-			// columns gives 5.
-			int itemsInColumn = CM.TotalCount/this.columns;
+			// Target size per column in TotalCount units, rounded up so that every group finds a
+			// column: 11 lines over 2 columns gives 6.
+			int itemsInColumn = (CM.TotalCount + this.columns - 1)/this.columns;
 			int maxCount = 0;
 
 			for(int i=0; i<this.columns; i++)

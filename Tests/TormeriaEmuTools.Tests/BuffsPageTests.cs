@@ -17,6 +17,15 @@ namespace Tormeria.EmuTools.Tests
 			return ((IAddinPage)program.Addins["Buffs"]).Buffs;
 		}
 
+		/// <summary>How many groups of lines a summary has placed in its columns to draw.</summary>
+		private static int Groups(Control page, string summary)
+		{
+			int groups = 0;
+			foreach (object column in (System.Collections.ArrayList)Running.Field(Running.Find<Control>(page, summary).Controls[0], "Columns"))
+				groups += ((System.Collections.ArrayList)Running.Field(column, "Column")).Count;
+			return groups;
+		}
+
 		private static void Click(Control form, string button)
 		{
 			Running.Find<Button>(form, button).PerformClick();
@@ -116,6 +125,7 @@ namespace Tormeria.EmuTools.Tests
 				Running.Find<TabControl>(page, "tabControl1").SelectedIndex = 0;
 				Running.Find<TabControl>(page, "tabControl1").SelectedIndex = 1;
 				Assert.Equal(10, PerksPageTests.Shown(page, "effectsSummary2").GetByID(16).Value);
+				Assert.Equal(1, Groups(page, "effectsSummary2"));
 			}
 		}
 

@@ -88,7 +88,7 @@ namespace Tormeria.EmuTools.Tests
 			}
 		}
 
-		private static ItemSelectEx Selector(Running program, string skill)
+		internal static ItemSelectEx Selector(Running program, string skill)
 		{
 			foreach (Control control in program.Find<Panel>("panSkills").Controls.Find("itemSelectInnerPane1", true)[0].Controls)
 				if (((ItemSelectEx)control).SkillName == skill)

@@ -38,6 +38,9 @@ namespace Tormeria.EmuTools.Tests
 				ItemSelectEx pistol = (ItemSelectEx)program.Find<Panel>("panSkills").Controls.Find("itemSelectInnerPane1", true)[0].Controls[0];
 				Assert.Equal("Pistol", pistol.SkillName);
 				Assert.Equal("12", Max(pistol));
+				categories.SelectedIndex = categories.FindStringExact("Nanos & Aiding");
+				Assert.Equal("12", Max(CharacterPageTests.Selector(program, "BiologicalMetamorphosis")));
+				categories.SelectedIndex = categories.FindStringExact("Ranged");
 
 				program.Menu("Character", "Character", "Max Abilities").PerformClick();
 				Assert.Equal("79", Max(pistol));
@@ -65,6 +68,31 @@ namespace Tormeria.EmuTools.Tests
 				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 1);
 				Assert.True(character.IPUsed <= character.IPAvailable);
 				Assert.Equal(8, program.Value("selStrength"));
+			}
+		}
+
+		[Fact]
+		public void LoweringTheLevel_BringsASkillDownToItsNewCap_AndItsIpWithIt()
+		{
+			using (Running program = new Running())
+			{
+				Running.Choose(program.Find<ComboBox>("cbBreeds"), "Nanomage");
+				Running.Choose(program.Find<ComboBox>("cbProfessions"), "Doctor");
+				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 19);
+				Running.Enter(program.Find<ItemSelectEx>("selIntelligence"), 500);
+				ListBox categories = program.Find<ListBox>("lstSkillList");
+				categories.SelectedIndex = categories.FindStringExact("Trade & Repair");
+				ItemSelectEx computer = CharacterPageTests.Selector(program, "ComputerLiteracy");
+				Running.Enter(computer, 999);
+				Assert.Equal("140", computer.Controls.Find("txtData", true)[0].Text);
+
+				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 11);
+				Assert.Equal(39, program.Value("selIntelligence"));
+				Assert.Equal("69", Max(computer));
+				Assert.Equal("69", computer.Controls.Find("txtData", true)[0].Text);
+				string ip = program.Text("lblIP");
+				Running.Press(computer, "btnRight", 1);
+				Assert.Equal(ip, program.Text("lblIP"));
 			}
 		}
 	}

@@ -234,6 +234,7 @@ namespace Tormeria.EmuTools.Skills.Character
             set
             {
                 level = value;
+                Recalc();
             }
         }
         public int Profession
@@ -308,11 +309,12 @@ namespace Tormeria.EmuTools.Skills.Character
                 if (Skills.Contains(SkillItems[id].BaseSkills[i].SkillID))
                 {
                     Interface.Skills.Character.ICharacterSkill skill = Skills[SkillItems[id].BaseSkills[i].SkillID];
-                    minBaseSkills += (skill.Value) * (SkillItems[id].BaseSkills[i].Percentage / 100.0);
+                    minBaseSkills += (skill.Value) * SkillItems[id].BaseSkills[i].Percentage;
                 }
 
             }
 
+            minBaseSkills /= 100.0;
             if (minBaseSkills <= 0)
                 return 0;
 
@@ -331,11 +333,12 @@ namespace Tormeria.EmuTools.Skills.Character
                     if (Skills.Contains(SkillItems[id].BaseSkills[i].SkillID))
                     {
                         Interface.Skills.Character.ICharacterSkill skill = Skills[SkillItems[id].BaseSkills[i].SkillID];
-                        minBaseSkills += (skill.Value) * (SkillItems[id].BaseSkills[i].Percentage / 100.0);
+                        minBaseSkills += (skill.Value) * SkillItems[id].BaseSkills[i].Percentage;
                     }
 
                 }
 
+                minBaseSkills /= 100.0;
                 if (minBaseSkills <= 0)
                     return 0;
 
