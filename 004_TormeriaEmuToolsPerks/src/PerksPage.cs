@@ -236,6 +236,9 @@ namespace Tormeria.EmuTools.Perks
 
         public void LoadData(XmlDocument doc)
         {
+            perkPoints.Perks.Clear();
+            ShowPerkOptions();
+            ShowPoints();
             string profession = doc.DocumentElement.Attributes["profession"].InnerText;
             string level = doc.DocumentElement.Attributes["level"].InnerText;
             foreach (ListItem item in GetDisplay().cbProfession.Items)
@@ -351,6 +354,7 @@ namespace Tormeria.EmuTools.Perks
             GetDisplay().lstPerks.SelectedIndex = 0;
             GetDisplay().lstPerks.SelectedIndexChanged += new EventHandler(lstPerks_SelectedIndexChanged);
             ShowPerkOptions();
+            ShowPoints();
         }
 
         private bool IsGeneric(IRequirements reqs)
@@ -508,6 +512,8 @@ namespace Tormeria.EmuTools.Perks
                         item.Name = item.Value;
                     item.Name = zzz + item.Name;
                 }
+                else
+                    item.Name = (item.Name.StartsWith("(Gen") ? "(Gen) " : "") + item.Value;
             }
 
             CurrencyManager x = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];

@@ -241,6 +241,9 @@ namespace Tormeria.EmuTools.AIPerks
 		#region LoadData
 		public void LoadData(XmlDocument doc)
 		{
+			perkPoints.Perks.Clear();
+			ShowPerkOptions();
+			ShowPoints();
 			string professionStr = doc.DocumentElement.Attributes["profession"].InnerText;
 			string levelStr = doc.DocumentElement.Attributes["level"].InnerText;
 			foreach(ListItem item in GetDisplay().cbProfession.Items)
@@ -362,6 +365,7 @@ namespace Tormeria.EmuTools.AIPerks
 			GetDisplay().lstPerks.SelectedIndex = 0;
 			GetDisplay().lstPerks.SelectedIndexChanged += new EventHandler(lstPerks_SelectedIndexChanged);			
 			ShowPerkOptions();
+			ShowPoints();
 		}
 
 		#endregion
@@ -526,6 +530,8 @@ namespace Tormeria.EmuTools.AIPerks
 						listItem.Name =	listItem.Value;
 					listItem.Name = gen + listItem.Name;
 				}
+				else
+					listItem.Name = (listItem.Name.StartsWith("(Gen") ? "(Gen) " : "") + listItem.Value;
 			}
 			CurrencyManager m = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
 			if(m != null) m.Refresh();

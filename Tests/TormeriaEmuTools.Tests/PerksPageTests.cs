@@ -88,6 +88,9 @@ namespace Tormeria.EmuTools.Tests
 				Assert.Equal(10, summary.GetByID(116).Value);
 				Assert.Equal(10, summary.GetByID(152).Value);
 				Assert.Equal(40, summary.GetByID(1).Value);
+
+				program.Menu("Perks", "Clear").PerformClick();
+				Assert.Equal(new string[] { "Heavy Gunner", "Sure Shot", "(Gen) Nano Focus", "(Gen) Quick Feet", "(Gen) Toughness" }, Perks(page));
 			}
 		}
 
@@ -130,6 +133,31 @@ namespace Tormeria.EmuTools.Tests
 		}
 
 		[Fact]
+		public void ChangingTheCharactersProfession_LetsGoOfThePerksItDrops_OnBothPages()
+		{
+			using (Running program = new Running())
+			{
+				Running.Enter(program.Find<ItemSelectEx>("selLevel"), 120);
+				Interface.Skills.Character.ICharacterSkill assaultRifle = program.Page.SkillEmulator.Character.Skills[116];
+				int start = assaultRifle.Value;
+				TabPage perks = program.Tab("Perks");
+				Running.Choose(Running.Find<ComboBox>(perks, "cbProfession"), "Soldier");
+				Select(perks, "Heavy Gunner");
+				Tick(perks, 3);
+				TabPage ai = program.Tab("AI Perks");
+				Running.Enter(Running.Find<ItemSelectEx>(ai, "selAILevel"), 5);
+				Select(ai, "Alien Weaponry");
+				Tick(ai, 3);
+				Assert.Equal(start + 75, assaultRifle.Value);
+
+				Running.Choose(program.Find<ComboBox>("cbProfessions"), "Martial Artist");
+				Assert.StartsWith("Perk Points 0/", Running.Find<Label>(perks, "lblPoints").Text);
+				Assert.Equal("Perk Points 0/5", Running.Find<Label>(ai, "lblPoints").Text);
+				Assert.Equal(start, assaultRifle.Value);
+			}
+		}
+
+		[Fact]
 		public void PerksSaveDataThenLoadData_BringsThePerksBack_AndClearEmptiesThem()
 		{
 			XmlDocument saved;
@@ -148,11 +176,14 @@ namespace Tormeria.EmuTools.Tests
 			using (Running program = new Running())
 			{
 				TabPage page = program.Tab("Perks");
+				Select(page, "Toughness");
+				Tick(page, 1);
 				((ISaveData)program.Addins["Perks"]).LoadData(saved);
 				Assert.Equal("Martial Artist", Running.Find<ComboBox>(page, "cbProfession").Text);
 				Assert.Equal("Perk Points 3/4", Running.Find<Label>(page, "lblPoints").Text);
 				Assert.Equal(20, ((IAddinPage)program.Addins["Perks"]).Buffs.GetByID(100).Value);
 				Assert.Equal(20, ((IAddinPage)program.Addins["Perks"]).Buffs.GetByID(221).Value);
+				Assert.Null(((IAddinPage)program.Addins["Perks"]).Buffs.GetByID(152));
 
 				program.Menu("Perks", "Clear").PerformClick();
 				Assert.Equal("Perk Points 0/0", Running.Find<Label>(page, "lblPoints").Text);
@@ -168,6 +199,7 @@ namespace Tormeria.EmuTools.Tests
 			using (Running program = new Running())
 			{
 				TabPage page = program.Tab("AI Perks");
+				Assert.Equal("Perk Points 0/0", Running.Find<Label>(page, "lblPoints").Text);
 				Assert.Equal(new string[] { "Alien Weaponry", "(Gen) Alien Technology", "(Gen) Versatility" }, Perks(page));
 				Running.Choose(Running.Find<ComboBox>(page, "cbBreed"), "Atrox");
 				Assert.Equal(new string[] { "Alien Weaponry", "(Gen) Alien Technology", "(Gen) Brute Force" }, Perks(page));
@@ -190,13 +222,19 @@ namespace Tormeria.EmuTools.Tests
 			using (Running program = new Running())
 			{
 				TabPage page = program.Tab("AI Perks");
+				Running.Enter(Running.Find<ItemSelectEx>(page, "selLevel"), 120);
+				Running.Enter(Running.Find<ItemSelectEx>(page, "selAILevel"), 5);
+				Select(page, "Alien Technology");
+				Tick(page, 1);
 				((ISaveData)program.Addins["AI Perks"]).LoadData(saved);
+				Assert.Null(((IAddinPage)program.Addins["AI Perks"]).Buffs.GetByID(161));
 				Assert.Equal(45, ((IAddinPage)program.Addins["AI Perks"]).Buffs.GetByID(116).Value);
 				Assert.Equal("Alien Weaponry (3)", Running.Find<ListBox>(page, "lstPerks").Items[0].ToString());
 
 				program.Menu("AI Perks", "Clear").PerformClick();
 				Assert.Equal(0, ((IAddinPage)program.Addins["AI Perks"]).Buffs.Count());
 				Assert.False(Ticked(page, 1));
+				Assert.Equal("Alien Weaponry", Running.Find<ListBox>(page, "lstPerks").Items[0].ToString());
 			}
 		}
 	}
