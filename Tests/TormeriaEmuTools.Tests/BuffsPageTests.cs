@@ -141,6 +141,7 @@ namespace Tormeria.EmuTools.Tests
 					{
 						Running.WhenShown<NamedBuffForm>(delegate(NamedBuffForm edit)
 						{
+							edit.lstBuffs.SelectedIndex = edit.lstBuffs.FindStringExact("Party Buffs");
 							Click(edit, "btnAdd");
 							Running.Find<TextBox>(edit, "txtName").Text = "Test Buff";
 							Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
@@ -154,6 +155,7 @@ namespace Tormeria.EmuTools.Tests
 							Running.Enter((ItemSelectEx)Running.Find<Control>(edit, "itemSelectInnerPane1").Controls[0], 7);
 							Click(edit, "btnSave");
 							Assert.Contains("name=\"Test Buff\"", File.ReadAllText(Path.Combine(folder, "Test Buff.cbuff")));
+							Assert.Equal("Test Buff", edit.lstBuffs.SelectedItem);
 
 							Running.Find<TextBox>(edit, "txtName").Text = "Renamed Buff";
 							Click(edit, "btnSave");
@@ -169,6 +171,7 @@ namespace Tormeria.EmuTools.Tests
 						select.btnEdit.PerformClick();
 						ListBox available = Running.Find<ListBox>(select, "lstNot");
 						Assert.Equal(-1, available.FindStringExact("Renamed Buff"));
+						Assert.Equal(-1, available.FindStringExact("Test Buff"));
 						available.SelectedIndex = available.FindStringExact("Party Buffs");
 						Click(select, "btnAdd");
 						select.btnSearch.PerformClick();

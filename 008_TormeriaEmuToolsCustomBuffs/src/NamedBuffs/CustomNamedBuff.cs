@@ -196,6 +196,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
                 if (SelectedBuffs.ContainsKey(buff.Name)) SelectedBuffs.Remove(buff.Name);
                 if (SelectedCustomBuffs.ContainsKey(buff.Name)) SelectedCustomBuffs.Remove(buff.Name);
 
+                form.SkillsAvailable.Remove(buff.Name);
                 form.RemoveItem(buff.Name);
             }
         }

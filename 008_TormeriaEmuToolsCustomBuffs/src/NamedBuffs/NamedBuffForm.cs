@@ -422,15 +422,17 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 		}
 
 		private void AddNew() {
+			// Held here, because adding to the sorted list may reselect another buff under Mono.
+			CustomNamedBuff added = this.buff;
 			if (OnAddBuff != null) {
-				OnAddBuff(this.buff, new System.EventArgs());
+				OnAddBuff(added, new System.EventArgs());
 			}
 			// Add buff to listbox
-			lstBuffs.Items.Add(buff.Name);
+			lstBuffs.Items.Add(added.Name);
 			// Selecting the new entry fires SelectedIndexChanged, which reloads it from buffs
 			// through ShowBuff; this happens only once its name is a key in buffs.
-			if (buffs.ContainsKey(buff.Name)) {
-				lstBuffs.SelectedIndex = lstBuffs.FindStringExact(buff.Name);
+			if (buffs.ContainsKey(added.Name)) {
+				lstBuffs.SelectedIndex = lstBuffs.FindStringExact(added.Name);
 			}
 		}
 
