@@ -464,6 +464,7 @@ namespace Tormeria.EmuTools.Implants
 			IIndexItemSlot curSlot = symbiantData.IndexItems.Slots[slot];
 
 			cbImplantItems.Items.Clear();
+			LookupItem();
 			cbImplantItems.Items.Add("");
 			for(int i = 0; i < curSlot.Count; i++)
 			{
@@ -607,6 +608,8 @@ namespace Tormeria.EmuTools.Implants
 					string y = x.Message;
 				}
 			}
+			else
+				BuffChange();
 		}
 
 		private void cbBright_SelectedIndexChanged(object sender, System.EventArgs e)
@@ -845,7 +848,7 @@ namespace Tormeria.EmuTools.Implants
 				case "item":
 					this.cbType.SelectedIndex = 1;
 					string name = doc.DocumentElement["item"].Attributes["name"].InnerText;
-					this.cbImplantItems.SelectedIndex = cbImplantItems.FindString(name, 0);
+					this.cbImplantItems.SelectedIndex = cbImplantItems.FindString(name, -1);
 					break;
 			}
 		}

@@ -87,15 +87,16 @@ namespace Tormeria.EmuTools.Implants
 		}
 		void Combine(Effects effects, IEffects sourceEffects)
 		{
-			foreach(int i in sourceEffects.IDs)
+			for(int n = 0; n < sourceEffects.Count(); n++)
 			{
+				int i = sourceEffects[n].ID;
 				if(effects.GetByID(i) != null)
 				{
-					((Effect)effects.GetByID(i)).Value += sourceEffects.GetByID(i).Value;
+					((Effect)effects.GetByID(i)).Value += sourceEffects[n].Value;
 				} 
 				else 
 				{
-					effects.Add(new Effect(i,sourceEffects.GetByID(i).Value));
+					effects.Add(new Effect(i,sourceEffects[n].Value));
 				}
 			}
 		}

@@ -94,8 +94,11 @@ namespace Tormeria.EmuTools.Tests
 				Running.Find<ComboBox>(head, "cbType").SelectedIndex = 1;
 				Assert.Equal(new string[] { "", "Brain Symbiant, Artillery Unit Aban (100)", "Superior Brain Symbiant, Artillery Unit Aban (200)",
 					"Brain Symbiant, Support Unit Aban (100)", "Brain Symbiant, Control Unit Aban (100)" }, Symbiants(head));
+				Running.Find<ComboBox>(head, "cbImplantItems").SelectedIndex = 1;
+				Assert.NotEqual(0, Buffs(program).Count());
 				Running.Choose(Running.Find<ComboBox>(page, "cbProfession"), "Doctor");
 				Assert.Equal(new string[] { "", "Brain Symbiant, Support Unit Aban (100)" }, Symbiants(head));
+				Assert.Equal(0, Buffs(program).Count());
 
 				Control leg = Location(page, "Leg");
 				Running.Find<ComboBox>(leg, "cbType").SelectedIndex = 1;
@@ -188,6 +191,15 @@ namespace Tormeria.EmuTools.Tests
 				Assert.Equal(105, summary.GetByID(100).Value);
 				Assert.Equal(63, summary.GetByID(124).Value);
 				Assert.Equal(6 + 105, program.Page.SkillEmulator.Character.Skills[100].Value);
+
+				Interface.Skills.Character.ICharacterSkill dodge = program.Page.SkillEmulator.Character.Skills[154];
+				int start = dodge.Value;
+				Cluster(page, "Feet", null, "DodgeRanged", "DodgeRanged", 150);
+				Assert.Equal(start + 33 + 22, dodge.Value);
+				Cluster(page, "Feet", null, null, null, 150);
+				Assert.Equal(start, dodge.Value);
+				program.Menu("Implants", "Clear").PerformClick();
+				Assert.Equal(6, program.Page.SkillEmulator.Character.Skills[100].Value);
 			}
 		}
 
@@ -203,6 +215,7 @@ namespace Tormeria.EmuTools.Tests
 				Control head = Location(page, "Head");
 				Running.Find<ComboBox>(head, "cbType").SelectedIndex = 1;
 				Running.Find<ComboBox>(head, "cbImplantItems").SelectedIndex = 1;
+				Running.Find<ComboBox>(Location(page, "Chest"), "cbType").SelectedIndex = 1;
 				saved = ((ISaveData)program.Addins["Implants"]).SaveData();
 			}
 
@@ -216,6 +229,7 @@ namespace Tormeria.EmuTools.Tests
 				Assert.Equal("MartialArts 33", Shown(ear, "cbBright"));
 				Assert.Equal("FirstAid 22", Shown(ear, "cbFaded"));
 				Assert.Equal("Brain Symbiant, Support Unit Aban (100)", Shown(Location(page, "Head"), "cbImplantItems"));
+				Assert.Equal(string.Empty, Shown(Location(page, "Chest"), "cbImplantItems"));
 				Assert.Equal(25, Buffs(program).GetByID(124).Value);
 				Assert.Equal(15 + 22, Buffs(program).GetByID(123).Value);
 
