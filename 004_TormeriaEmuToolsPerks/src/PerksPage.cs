@@ -498,22 +498,18 @@ namespace Tormeria.EmuTools.Perks
 
             foreach (ListItemString item in list)
             {
-                if (perkPoints.Perks.ContainsKey(item.Value))
+                // A perk no longer taken is not in Perks, and gets its plain name back.
+                qls = (ItemQLs)perkPoints.Perks[item.Value];
+                zzz = string.Empty;
+                if (item.Name.StartsWith("(Gen"))
+                    zzz = "(Gen) ";
+                if (qls != null && qls.Count() > 0)
                 {
-                    qls = (ItemQLs)perkPoints.Perks[item.Value];
-                    zzz = string.Empty;
-                    if (item.Name.StartsWith("(Gen"))
-                        zzz = "(Gen) ";
-                    if (qls.Count() > 0)
-                    {
-                        item.Name = item.Value + " (" + qls.Count() + ")";
-                    }
-                    else
-                        item.Name = item.Value;
-                    item.Name = zzz + item.Name;
+                    item.Name = item.Value + " (" + qls.Count() + ")";
                 }
                 else
-                    item.Name = (item.Name.StartsWith("(Gen") ? "(Gen) " : "") + item.Value;
+                    item.Name = item.Value;
+                item.Name = zzz + item.Name;
             }
 
             CurrencyManager x = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];

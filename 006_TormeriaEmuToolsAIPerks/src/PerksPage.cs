@@ -514,24 +514,20 @@ namespace Tormeria.EmuTools.AIPerks
 			int i = GetDisplay().lstPerks.SelectedIndex;
 			foreach(ListItemString listItem in list)
 			{
-				if(perkPoints.Perks.ContainsKey(listItem.Value))
+				// A perk no longer taken is not in Perks, and gets its plain name back.
+				ItemQLs itemQLs = (ItemQLs)perkPoints.Perks[listItem.Value];
+				string gen = string.Empty;
+				if(listItem.Name.StartsWith("(Gen"))
 				{
-					ItemQLs itemQLs = (ItemQLs)perkPoints.Perks[listItem.Value];
-					string gen = string.Empty;
-					if(listItem.Name.StartsWith("(Gen"))
-					{
-						gen = "(Gen) ";
-					}
-					if(itemQLs.Count() > 0)
-					{
-						listItem.Name =	listItem.Value + " (" + itemQLs.Count().ToString() + ")";
-					}
-					else
-						listItem.Name =	listItem.Value;
-					listItem.Name = gen + listItem.Name;
+					gen = "(Gen) ";
+				}
+				if(itemQLs != null && itemQLs.Count() > 0)
+				{
+					listItem.Name =	listItem.Value + " (" + itemQLs.Count().ToString() + ")";
 				}
 				else
-					listItem.Name = (listItem.Name.StartsWith("(Gen") ? "(Gen) " : "") + listItem.Value;
+					listItem.Name =	listItem.Value;
+				listItem.Name = gen + listItem.Name;
 			}
 			CurrencyManager m = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
 			if(m != null) m.Refresh();
