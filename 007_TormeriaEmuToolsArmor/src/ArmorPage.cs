@@ -427,6 +427,7 @@ namespace Tormeria.EmuTools.Armor
 						{
 							item.Find(lis.Value);
 						}
+						item.ResumeLayout();
 					}
 					parentForm.Close();
 				}
@@ -460,6 +461,7 @@ namespace Tormeria.EmuTools.Armor
 						{
 							item.Find(lis.Value);
 						}
+						item.ResumeLayout();
 					}
 					parentForm.Close();
 				}
@@ -486,6 +488,7 @@ namespace Tormeria.EmuTools.Armor
 						item.SuspendLayout();
 						item.Find(parentForm.cbTier.SelectedValue.ToString(), 
 							parentForm.cbProfession.SelectedValue.ToString());
+						item.ResumeLayout();
 					}
 					parentForm.Close();
 				}
@@ -553,6 +556,7 @@ namespace Tormeria.EmuTools.Armor
 								break;
 						}
 					}
+					item.ResumeLayout();
 				}
 			}
 		}
@@ -570,6 +574,7 @@ namespace Tormeria.EmuTools.Armor
 			form.DataItemLookup = lookup;
 			form.ApplyItem += new ApplyItemHandler(form_ApplyItem);
 			form.ShowDialog();
+			form.Dispose();
 		}
 
 		private void form_ApplyItem(IDataItem dataItem, int QL, string slot)
@@ -581,6 +586,7 @@ namespace Tormeria.EmuTools.Armor
 					item.SuspendLayout();
 					item.Find(dataItem.Name);
 					item.SetQL(QL);
+					item.ResumeLayout();
 				}
 			}
 		}

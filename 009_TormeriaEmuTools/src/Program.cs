@@ -217,6 +217,7 @@ namespace Tormeria.EmuTools
 
 			#region Misc
 
+			skillEmulator.Character.OnDataChanged -= new EventHandler(Character_OnDataChanged);
 			skillEmulator.Character.OnDataChanged += new EventHandler(Character_OnDataChanged);
 			#endregion
 		}

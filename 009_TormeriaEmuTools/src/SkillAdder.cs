@@ -95,7 +95,7 @@ namespace Tormeria.EmuTools
 			this.txtDisplayed.Size = new System.Drawing.Size(152, 20);
 			this.txtDisplayed.TabIndex = 0;
 			this.txtDisplayed.Text = "";
-			this.txtDisplayed.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtDisplayed_KeyPress);
+			this.txtDisplayed.TextChanged += new System.EventHandler(this.txtDisplayed_TextChanged);
 			// 
 			// lstDisplayed
 			// 
@@ -142,7 +142,7 @@ namespace Tormeria.EmuTools
 			this.txtNot.Size = new System.Drawing.Size(152, 20);
 			this.txtNot.TabIndex = 2;
 			this.txtNot.Text = "";
-			this.txtNot.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtNot_KeyPress);
+			this.txtNot.TextChanged += new System.EventHandler(this.txtNot_TextChanged);
 			// 
 			// lstNot
 			// 
@@ -200,7 +200,7 @@ namespace Tormeria.EmuTools
 		}
 		#endregion
 
-		private void txtNot_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtNot_TextChanged(object sender, System.EventArgs e)
 		{
 			// FindString does a case-insensitive prefix match and gives -1 when nothing matches,
 			// which clears the selection.
@@ -217,7 +217,7 @@ namespace Tormeria.EmuTools
 			}
 		}
 
-		private void txtDisplayed_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtDisplayed_TextChanged(object sender, System.EventArgs e)
 		{
 			this.lstDisplayed.SelectedIndex = this.lstDisplayed.FindString(this.txtDisplayed.Text);
 		}

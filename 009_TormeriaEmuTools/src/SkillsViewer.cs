@@ -148,6 +148,7 @@ namespace Tormeria.EmuTools
 					SkillItem s = (SkillItem)cat[j];
 
 					if ( s.Show ) {
+						minmax = cat.Editable;
 						if ( s.Editable == false )
 							minmax = false;
 

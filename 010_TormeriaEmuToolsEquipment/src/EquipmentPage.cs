@@ -479,6 +479,7 @@ namespace Tormeria.EmuTools.Equipment
             form.DataItemLookup = lookup;
             form.ApplyItem += new ApplyItemHandler(form_ApplyItem);
             form.ShowDialog();
+            form.Dispose();
         }
 
         private void WeaponSearch()
@@ -489,6 +490,7 @@ namespace Tormeria.EmuTools.Equipment
             form.DataItemLookup = weaponLookup;
             form.ApplyItem += new ApplyItemHandler(formWeapon_ApplyItem);
             form.ShowDialog();
+            form.Dispose();
         }
 
         /// <summary>
@@ -503,6 +505,7 @@ namespace Tormeria.EmuTools.Equipment
                     item.SuspendLayout();
                     item.Find(dataItem.Name);
                     item.SetQL(QL);
+                    item.ResumeLayout();
                 }
             }
         }
@@ -524,6 +527,7 @@ namespace Tormeria.EmuTools.Equipment
                     item.SuspendLayout();
                     item.Lookup(dataItem.Name);
                     item.SetQL(QL);
+                    item.ResumeLayout();
                 }
             }
         }

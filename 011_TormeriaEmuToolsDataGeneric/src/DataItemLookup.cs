@@ -19,6 +19,7 @@ namespace Tormeria.EmuTools.Data.Generic
 		static Lookup Lookup = new Lookup();
 
 		IIndexItems indexItems = null;
+		IIndexItems alternateIndexItems = null;
 		IDataItems _DataItems = new DataItems();
 
 		bool _PreLoaded = false;
@@ -234,7 +235,7 @@ namespace Tormeria.EmuTools.Data.Generic
 							return false;
 					}
 					Found = true;
-					break;
+					continue;
 				}
 				if (!Found)
 					return false;
@@ -387,9 +388,9 @@ namespace Tormeria.EmuTools.Data.Generic
 		{
 			get
 			{
-				if (indexItems == null)
-					indexItems = IndexItemsCreator.CreateAlternateImplantIndexItems(this);
-				return indexItems;
+				if (alternateIndexItems == null)
+					alternateIndexItems = IndexItemsCreator.CreateAlternateImplantIndexItems(this);
+				return alternateIndexItems;
 			}
 		}
 

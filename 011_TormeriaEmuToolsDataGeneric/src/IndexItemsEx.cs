@@ -67,7 +67,7 @@ namespace Tormeria.EmuTools.Data.Generic
 					IndexItemGroup group = (IndexItemGroup)slot[0];
 					string itemName = item.Name;
 					int minQL = item.MinQL;
-					int maxQL = item.MinQL;
+					int maxQL = item.MaxQL;
 					group.Add(new IndexItem(minQL, maxQL, itemName));
 				}
 			}

@@ -12,6 +12,7 @@ namespace Tormeria.EmuTools.Data.Generic
 		private const string DATA_FILE = "items.xml";
 		private static Lookup Lookup = new Lookup();
 		private IIndexItems indexItems = null;
+		private IIndexItems alternateIndexItems = null;
 		private IDataItems _DataItems = new DataItems();
 		private bool _PreLoaded = false;
 		private string dataFile;
@@ -304,7 +305,7 @@ namespace Tormeria.EmuTools.Data.Generic
 						}
 					}
 					found = true;
-					break;
+					continue;
 				}
 
 				if(found == false)
@@ -469,11 +470,11 @@ namespace Tormeria.EmuTools.Data.Generic
 		{
 			get
 			{
-				if(indexItems == null)
+				if(alternateIndexItems == null)
 				{
-					indexItems = IndexItemsCreator.CreateAlternateImplantIndexItems(this);
+					alternateIndexItems = IndexItemsCreator.CreateAlternateImplantIndexItems(this);
 				}
-				return indexItems;
+				return alternateIndexItems;
 			}
 		}
 

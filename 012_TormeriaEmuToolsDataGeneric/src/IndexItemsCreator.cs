@@ -442,7 +442,7 @@ namespace Tormeria.EmuTools.Data.Generic
 
 					string name = dataItem.Name;
 					int minql = dataItem.MinQL;
-					int maxql = dataItem.MinQL;
+					int maxql = dataItem.MaxQL;
 					indexGroup.Add(new IndexItem(minql, maxql, name));
 					
 				}

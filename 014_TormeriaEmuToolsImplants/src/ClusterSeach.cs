@@ -110,7 +110,7 @@ namespace Tormeria.EmuTools.Implants
 			this.txtDisplayed.Size = new System.Drawing.Size(152, 20);
 			this.txtDisplayed.TabIndex = 0;
 			this.txtDisplayed.Text = "";
-			this.txtDisplayed.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtDisplayed_KeyPress);
+			this.txtDisplayed.TextChanged += new System.EventHandler(this.txtDisplayed_TextChanged);
 			// 
 			// lstDisplayed
 			// 
@@ -157,7 +157,7 @@ namespace Tormeria.EmuTools.Implants
 			this.txtNot.Size = new System.Drawing.Size(152, 20);
 			this.txtNot.TabIndex = 2;
 			this.txtNot.Text = "";
-			this.txtNot.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtNot_KeyPress);
+			this.txtNot.TextChanged += new System.EventHandler(this.txtNot_TextChanged);
 			// 
 			// lstNot
 			// 
@@ -224,7 +224,7 @@ namespace Tormeria.EmuTools.Implants
 		}
 		#endregion
 
-		private void txtNot_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtNot_TextChanged(object sender, System.EventArgs e)
 		{
 			// FindString does a prefix match; with no match it returns -1, which clears the
 			// selection.
@@ -242,7 +242,7 @@ namespace Tormeria.EmuTools.Implants
 			}
 		}
 
-		private void txtDisplayed_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtDisplayed_TextChanged(object sender, System.EventArgs e)
 		{
 			lstDisplayed.SelectedIndex = lstDisplayed.FindString(txtDisplayed.Text);
 		}

@@ -82,7 +82,7 @@ namespace Tormeria.EmuTools.Data.Nano
 					IndexItemGroup group = islot[0] as IndexItemGroup;
 					String name = item.Name;
 					int minql = item.MinQL;
-					int maxql = item.MinQL;
+					int maxql = item.MaxQL;
 					group.Add(new IndexItem(minql, maxql, name));
 				}
 			}

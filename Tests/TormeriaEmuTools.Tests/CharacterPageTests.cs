@@ -128,7 +128,34 @@ namespace Tormeria.EmuTools.Tests
 				SetMySkills(program, "Pistol", "Treatment");
 				Assert.Equal("My Skills", program.Find<ListBox>("lstSkillList").SelectedItem.ToString());
 				Assert.Equal(new string[] { "Pistol", "Treatment" }, Shown(program));
+
+				// Each search box selects the first skill that starts with all that is typed in it.
+				string[] selected = new string[3];
+				Running.WhenShown<SkillAdder>(delegate(SkillAdder dialog)
+				{
+					selected[0] = Typed(dialog, "txtNot", "lstNot", "Br");
+					((Button)dialog.Controls.Find("btnAdd", true)[0]).PerformClick();
+					selected[1] = Typed(dialog, "txtNot", "lstNot", "Ps");
+					((Button)dialog.Controls.Find("btnAdd", true)[0]).PerformClick();
+					selected[2] = Typed(dialog, "txtDisplayed", "lstDisplayed", "Ps");
+					((Button)dialog.Controls.Find("button1", true)[0]).PerformClick();
+					dialog.btnSearch.PerformClick();
+				});
+				program.Find<Button>("btnMySkills").PerformClick();
+				Assert.Equal(new string[] { "Brawl", "PsychologicalModification", "PsychologicalModification" }, selected);
+				Assert.Equal(new string[] { "Brawl", "Pistol", "Treatment" }, Shown(program));
 			}
+		}
+
+		/// <summary>Types the keys into a search box as the keyboard does, and returns what its list selects.</summary>
+		private static string Typed(Form dialog, string box, string list, string keys)
+		{
+			Control search = dialog.Controls.Find(box, true)[0];
+			search.Text = string.Empty;
+			foreach (char key in keys)
+				Running.Call(search, "WndProc", Message.Create(search.Handle, 0x0102, (IntPtr)key, IntPtr.Zero));
+			object item = ((ListBox)dialog.Controls.Find(list, true)[0]).SelectedItem;
+			return item == null ? null : item.ToString();
 		}
 
 		[Fact]

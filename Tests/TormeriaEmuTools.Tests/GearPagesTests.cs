@@ -20,6 +20,15 @@ namespace Tormeria.EmuTools.Tests
 			return null;
 		}
 
+		/// <summary>Whether the slot still lays its controls out, once the page has put an item in it.</summary>
+		private static bool LaysOut(TabPage page, string slot)
+		{
+			bool laidOut = false;
+			Slot(page, slot).Layout += delegate { laidOut = true; };
+			Slot(page, slot).PerformLayout();
+			return laidOut;
+		}
+
 		private static string[] Choices(ArmorItem item)
 		{
 			ComboBox items = Running.Find<ComboBox>(item, "cbItems");
@@ -121,6 +130,8 @@ namespace Tormeria.EmuTools.Tests
 				Running.Find<Button>(page, "btnWeaponSearch").PerformClick();
 				Assert.Equal("Hunting Rifle 50", Chosen(page, "RightWeapon"));
 				Assert.Equal(3, ((IAddinPage)program.Addins["Utilities"]).Buffs.GetByID(113).Value);
+				Assert.True(LaysOut(page, "NCU3"));
+				Assert.True(LaysOut(page, "RightWeapon"));
 			}
 		}
 
@@ -160,6 +171,7 @@ namespace Tormeria.EmuTools.Tests
 				Assert.Equal("Doctor", Running.Find<ComboBox>(page, "cbProfession").Text);
 				Assert.Equal("Tier 1 Doctor Helmet 1", Chosen(page, "Head"));
 				Assert.Equal("Tier 1 Doctor Legwear 1", Chosen(page, "Legs"));
+				Assert.True(LaysOut(page, "Head"));
 			}
 		}
 
@@ -191,6 +203,7 @@ namespace Tormeria.EmuTools.Tests
 				});
 				Running.Find<Button>(page, "btnDetailed").PerformClick();
 				Assert.Equal("Amulet of Focus 120", Chosen(page, "Neck"));
+				Assert.True(LaysOut(page, "Neck"));
 			}
 		}
 

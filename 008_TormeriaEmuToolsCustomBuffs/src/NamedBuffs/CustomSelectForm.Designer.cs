@@ -100,7 +100,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.txtDisplayed.Size = new System.Drawing.Size(152, 20);
 			this.txtDisplayed.TabIndex = 0;
 			this.txtDisplayed.Text = "";
-			this.txtDisplayed.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtDisplayed_KeyPress);
+			this.txtDisplayed.TextChanged += new System.EventHandler(this.txtDisplayed_TextChanged);
 			// 
 			// lstDisplayed
 			// 
@@ -144,7 +144,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.txtNot.Size = new System.Drawing.Size(152, 20);
 			this.txtNot.TabIndex = 2;
 			this.txtNot.Text = "";
-			this.txtNot.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtNot_KeyPress);
+			this.txtNot.TextChanged += new System.EventHandler(this.txtNot_TextChanged);
 			// 
 			// lstNot
 			// 
@@ -213,7 +213,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 
 
 
-		private void txtNot_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtNot_TextChanged(object sender, System.EventArgs e)
 		{
 			lstNot.SelectedIndex = lstNot.FindString(txtNot.Text);
 		}
@@ -230,7 +230,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			}
 		}
 
-		private void txtDisplayed_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtDisplayed_TextChanged(object sender, System.EventArgs e)
 		{
 			lstDisplayed.SelectedIndex = lstDisplayed.FindString(txtDisplayed.Text);
 		}

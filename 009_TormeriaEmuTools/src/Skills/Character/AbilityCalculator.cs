@@ -34,7 +34,7 @@ namespace Tormeria.EmuTools.Skills.Character
         public bool ValidValue(int val)
         {
             int newIpCost = IpManager.CalcIP(GetAbilityCost(), val + GetMinValue() - 1, GetMinValue());
-            return (IpManager.UsedIP - ipCost) + newIpCost < IpManager.TotalIP;
+            return (IpManager.UsedIP - ipCost) + newIpCost <= IpManager.TotalIP;
         }
         public IDataManipulator DataManipulator()
         {
@@ -269,7 +269,7 @@ namespace Tormeria.EmuTools.Skills.Character
             {
                 // Increment upto level 200 
                 buffValue += level * breedAbility.Pre200Increment;
-                if (buffValue >= breedAbility.Pre200cap)
+                if (buffValue >= breedAbility.Pre200cap - breedAbility.StartValue)
                     buffValue = breedAbility.Pre200cap - breedAbility.StartValue;
             }
             else if (level > 200)

@@ -278,7 +278,7 @@ namespace Tormeria.EmuTools.Skills.Character {
 		private double RoundUp(double val) {
 			double nextVal = Math.Floor(val);
 			if (nextVal != val) {
-				val++;
+				val = nextVal + 1;
 			}
 			return val;
 		}

@@ -42,7 +42,7 @@ namespace Tormeria.EmuTools.Skills.Character
         public bool ValidValue(int val)
         {
             int newIpCost = IpManager.CalcIP(GetSkillCost(), val + GetMinValue(), GetMinValue() + 1);
-            return (IpManager.UsedIP - ipCost) + newIpCost < IpManager.TotalIP;
+            return (IpManager.UsedIP - ipCost) + newIpCost <= IpManager.TotalIP;
         }
         public IDataManipulator DataManipulator()
         {
