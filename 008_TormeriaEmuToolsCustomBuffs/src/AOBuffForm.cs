@@ -160,6 +160,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.controller = new NanoController(nf, fullNanoDirectory, _NanoData);
 			nf.btnApply.Click += new System.EventHandler(this.btnApply_Click);
 			nf.ShowDialog(this);
+			nf.Dispose();
 		}
 
 		private void SkillAdder_Load(object sender, System.EventArgs e)

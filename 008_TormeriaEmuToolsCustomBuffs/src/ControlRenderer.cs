@@ -103,6 +103,7 @@ namespace Tormeria.EmuTools.CustomBuffs
                 {
                     i.Info -= new InfoEventHandler(buff_Info);
                     i.OnDataChanged -= new EventHandler(buff_OnDataChanged);
+                    i.GotFocus -= new EventHandler(control_GotFocus);
 
                     i.Info += new InfoEventHandler(buff_Info);
                     i.OnDataChanged += new EventHandler(buff_OnDataChanged);
@@ -148,6 +149,7 @@ namespace Tormeria.EmuTools.CustomBuffs
             {
                 item.Info -= new InfoEventHandler(buff_Info);
                 item.OnDataChanged -= new EventHandler(buff_OnDataChanged);
+                item.GotFocus -= new EventHandler(control_GotFocus);
 
                 item.Info += new InfoEventHandler(buff_Info);
                 item.OnDataChanged += new EventHandler(buff_OnDataChanged);
@@ -191,7 +193,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         }
         private void control_GotFocus(object sender, EventArgs e)
         {
-            OnSelectedItem(sender, e);
+            if (OnSelectedItem != null) OnSelectedItem(sender, e);
         }
         #endregion
     }

@@ -402,6 +402,7 @@ namespace Tormeria.EmuTools.CustomBuffs
                 //save the vurrent state
                 IndividualSkills = newlist;
             }
+            adhoc.Dispose();
             this.Render();
         }
 
@@ -454,6 +455,7 @@ namespace Tormeria.EmuTools.CustomBuffs
                 }
                 AOSkills = newlist;
             }
+            form.Dispose();
             Render();
         }
         void render_Info(string text)

@@ -138,6 +138,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 					SetEffects();
 					SetRequirements();
 					SetNCU();
+					Form.chkNCU.CheckStateChanged-=new EventHandler(chkNCU_CheckStateChanged);
 					Form.chkNCU.CheckStateChanged+=new EventHandler(chkNCU_CheckStateChanged);
 				}
 			}

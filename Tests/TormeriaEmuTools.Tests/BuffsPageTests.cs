@@ -166,7 +166,39 @@ namespace Tormeria.EmuTools.Tests
 
 							Click(edit, "btnDelete");
 							Assert.False(File.Exists(Path.Combine(folder, "Test Buff.cbuff")));
+
+							// A new buff has nothing saved to delete, and a new set of effects is
+							// unsaved until Save: closing asks first.
+							edit.lstBuffs.SelectedIndex = edit.lstBuffs.FindStringExact("Party Buffs");
+							Click(edit, "btnAdd");
+							Click(edit, "btnDelete");
+							Assert.NotEqual(-1, edit.lstBuffs.FindStringExact("Party Buffs"));
+							Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
+							{
+								ListBox skills = Running.Find<ListBox>(adder, "lstNot");
+								skills.SelectedIndex = skills.FindStringExact("Stamina");
+								Click(adder, "btnAdd");
+								adder.btnSearch.PerformClick();
+							});
+							Click(edit, "btnEffects");
+							bool asked = false;
+							Timer answer = new Timer();
+							answer.Interval = 50;
+							answer.Tick += delegate
+							{
+								foreach (Form open in Application.OpenForms)
+									if (open.Text == "Close" && open.Visible)
+									{
+										answer.Stop();
+										asked = true;
+										open.DialogResult = DialogResult.Yes;
+										return;
+									}
+							};
+							answer.Start();
 							Click(edit, "btnClose");
+							answer.Stop();
+							Assert.True(asked);
 						});
 						select.btnEdit.PerformClick();
 						ListBox available = Running.Find<ListBox>(select, "lstNot");

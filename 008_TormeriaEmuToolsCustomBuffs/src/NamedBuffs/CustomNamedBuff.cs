@@ -114,6 +114,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
                     }
                 }
             }
+            form.Dispose();
         }
         /// <summary>
         /// Opens a form to add / alter and save buffs
@@ -128,6 +129,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
             add.OnSaveBuff += new EventHandler(form_OnSaveBuff);
             add.OnDeleteBuff += new EventHandler(form_OnDeleteBuff);
             add.ShowDialog(form);
+            add.Dispose();
         }
         //add a buff for editing, saving and loading
         void form_OnAddBuff(object sender, EventArgs e)

@@ -4,8 +4,8 @@
  * the buff's effects into a value manipulator keyed by attribute name and shows it in the effect
  * pane; Set Effects changes which attributes are present. Saving rebuilds the buff from the name
  * box and the manipulators and reports it to the host through add, save or delete events, with the
- * buff as sender. A flag set by manipulator changes and cleared on each redraw drives the
- * unsaved-changes prompt on close.
+ * buff as sender. A flag set by manipulator changes and by a new set of effects, and cleared when
+ * a buff is shown or saved, drives the unsaved-changes prompt on close.
  */
 using System;
 using System.Drawing;
@@ -323,8 +323,8 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 			}
 			itemEffects.MinMax = false;
 			itemEffects.Render();
-			// Every redraw treats the shown values as the saved state, so any caller of Render
-			// clears the unsaved-changes flag.
+			// A redraw treats the shown values as the saved state; only Set Effects restores the
+			// unsaved-changes flag after it.
 			dataChanged = false; 
 		}
 
@@ -348,9 +348,10 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 					grpEffects.Enabled = true;
 					break;
 				// Add mode wipes the name, file name and manipulators, so Save builds a new buff
-				// from empty fields until Set Effects adds attributes.
+				// from empty fields until Set Effects adds attributes; there is no saved buff to
+				// delete yet.
 				case EnumEditBuffType.Add:
-					btnDelete.Enabled = true; 
+					btnDelete.Enabled = false; 
 					btnSave.Enabled = true;
 					btnCancel.Enabled = true;
 					btnAdd.Enabled = false;
@@ -402,6 +403,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 						else {
 							SaveBuff();
 							UpdateBuff();
+							dataChanged = false;
 						}
 						SetEdit(EnumEditBuffType.Edit);
 						break;
@@ -468,7 +470,9 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 			foreach (string s in manipulator.Keys) {
 				adhoc.SkillsUsed.Add(s, new ListItem(s, CustomBuffPage.Lookup.AttributeNum(s)));
 			}
+			bool changed = dataChanged;
 			if (adhoc.ShowDialog(this) == DialogResult.OK) {
+				changed = true;
 				SortedList sl = new SortedList();
 				// Kept attributes reuse their existing manipulator and value, new ones start at 0,
 				// and dropped ones vanish because only the new list replaces manipulator.
@@ -489,8 +493,10 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs {
 				manipulator = sl;
 			}
 			// Runs even when the dialog is cancelled, redrawing the pane from the unchanged
-			// manipulators.
+			// manipulators; a new set of effects still counts as unsaved.
 			Render();
+			dataChanged = changed;
+			adhoc.Dispose();
 		}
 		#endregion
 		private void btnAdd_Click(object sender, System.EventArgs e) {
