@@ -254,7 +254,7 @@ namespace Tormeria.EmuTools.Data.Generic
 		
 		private IDataItem NextItem(XmlTextReader reader)
 		{
-			while(reader.Read())
+			while(reader.Name == "item" || reader.Read())
 			{
 				if (reader.Name == "item")
 				{

@@ -325,7 +325,7 @@ namespace Tormeria.EmuTools.Data.Generic
 
 		private IDataItem NextItem(XmlTextReader reader)
 		{
-			while(reader.Read())
+			while(reader.Name == "i" || reader.Read())
 			{
 				if(reader.Name == "i")
 				{

@@ -85,7 +85,8 @@ namespace Tormeria.EmuTools.Implants
 		private XmlDocument NextElement(XmlTextReader reader) {
 			XmlDocument doc = null;
 
-			while (reader.Read()) {
+			// ReadOuterXml leaves the reader on the node after the cluster, which may be the next one.
+			while (reader.Name == "cluster" || reader.Read()) {
 				if (reader.Name == "cluster") {
 					doc = new XmlDocument();
 					doc.LoadXml(reader.ReadOuterXml());

@@ -293,9 +293,9 @@ namespace Tormeria.EmuTools.Implants
 
 			foreach(ListItem li in lstDisplayed.Items)
 			{				
-				// Hashtable.Add throws on a duplicate key, so two listed items with the same Value
-				// would fail here.
-				skillsUsed.Add(li.Value, li );
+				// Keyed by Name, as Load looks the entries up; the names are unique, being the
+				// keys of SkillsAvailable.
+				skillsUsed.Add(li.Name, li );
 			}
 
 			DialogResult = DialogResult.OK;

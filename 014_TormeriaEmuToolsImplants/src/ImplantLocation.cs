@@ -684,7 +684,8 @@ namespace Tormeria.EmuTools.Implants
 		protected override void OnGotFocus(EventArgs e)
 		{
 			focus = true;
-			DrawFocusRect();
+			if (showFocus)
+				DrawFocusRect();
 			base.OnGotFocus (e);
 		}
 

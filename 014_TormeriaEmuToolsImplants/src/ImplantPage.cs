@@ -356,6 +356,7 @@ namespace Tormeria.EmuTools.Implants
 			string render = Path.Combine(implantDir, "render.xml");
 			StreamReader reader = new StreamReader(render);
 			render = reader.ReadToEnd();
+			reader.Close();
 			render = render.Replace("{0}", dataPath);
 			render = render.Replace("{1}", Path.Combine(implantDir, "clusters.xml"));
 			render = render.Replace("{2}", Path.Combine(implantDir, "render.xsl"));

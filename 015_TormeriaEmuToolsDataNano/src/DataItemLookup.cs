@@ -94,9 +94,9 @@ namespace Tormeria.EmuTools.Data.Nano
 		/// <returns>IDataItem object</returns>
 		private IDataItem	NextItem(XmlTextReader reader)
 		{
-			while(reader.Read())
+			while(reader.Name == "i" || reader.Read())
 			{
-				if(reader.Name == "item")
+				if(reader.Name == "i")
 				{					
 					reader.MoveToContent();
 					reader.MoveToFirstAttribute();
@@ -123,8 +123,8 @@ namespace Tormeria.EmuTools.Data.Nano
 		/// <returns></returns>
 		private IDataItem FindItemFromList(String name)
 		{
-			//in preloaded there should only be one nano being returned.
-			return _DataItems[name];
+			//in preloaded there should only be one nano being returned, under the name the index gives its aoid.
+			return _DataItems[((IndexItemsNano)IndexItems).Name(int.Parse(name))];
 		}
 
 		/// <summary>

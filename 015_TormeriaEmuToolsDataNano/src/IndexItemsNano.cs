@@ -107,7 +107,8 @@ namespace Tormeria.EmuTools.Data.Nano
 			foreach(DictionaryEntry entry in IndexFiles)
 			{
 				Profesion = entry.Key.ToString();
-				Load(String.Empty);
+				// Each file's group is added beside the others, as Load would clear them first.
+				LoadFile(Path.Combine(workingDirectory, entry.Value.ToString()), "All");
 			}
 		}
 		#endregion

@@ -120,7 +120,7 @@ namespace Tormeria.EmuTools
 			{
 				get
 				{
-					return null;
+					return string.Empty;
 				}
 				set
 				{
@@ -203,6 +203,8 @@ namespace Tormeria.EmuTools
 				{
 					components.Dispose();
 				}
+				if (timer != null)
+					timer.Dispose();
 			}
 			base.Dispose( disposing );
 		}
@@ -382,6 +384,8 @@ namespace Tormeria.EmuTools
 					timer.Enabled = false;
 				}
 				timerIterations = 0;
+				if (timer != null)
+					timer.Dispose();
 				timer = new Timer();
 				timer.Tick += new EventHandler(DecreaseItem);
 				timer.Interval = 300;
@@ -430,6 +434,8 @@ namespace Tormeria.EmuTools
 					timer.Enabled = false;
 				}
 				timerIterations = 0;
+				if (timer != null)
+					timer.Dispose();
 				timer = new Timer();
 				timer.Tick += new EventHandler(IncreaseItem);
 				timer.Interval = 300;

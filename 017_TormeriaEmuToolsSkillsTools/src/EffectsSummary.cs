@@ -350,6 +350,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 				y = lineSpace;
 				x += this.itemWidth;
 			}
+			C.Dispose();
 		}
 
 		private void EffectsSummaryInner_Resize(object sender, EventArgs e)

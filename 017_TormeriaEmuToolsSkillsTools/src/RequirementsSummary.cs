@@ -365,6 +365,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 				col1Y=y;
 				col1X=col2X + x;
 			}
+			C.Dispose();
 		}
 	}
 }

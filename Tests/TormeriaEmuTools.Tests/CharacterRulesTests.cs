@@ -113,5 +113,39 @@ namespace Tormeria.EmuTools.Tests
 				Assert.Null(loader["Other"]);
 			}
 		}
+
+		[Fact]
+		public void Lookups_PreloadEveryItemOfTheirFile_AndFindThemAfterwards()
+		{
+			string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName());
+			System.IO.Directory.CreateDirectory(folder);
+			using (Running program = new Running())
+			{
+				try
+				{
+					// Items written with no space between them.
+					System.IO.File.WriteAllText(System.IO.Path.Combine(folder, "items.xml"), "<items><i n=\"A\"><q ql=\"1\"/></i><i n=\"B\"><q ql=\"1\"/></i><i n=\"C\"><q ql=\"1\"/></i></items>");
+					string cluster = "<cluster name=\"{0}\" buff=\"124\"><x location=\"Head\" type=\"Shiny\"><q level=\"1\" value=\"6\"/></x></cluster>";
+					System.IO.File.WriteAllText(System.IO.Path.Combine(folder, "clusters.xml"), "<clusters>" + string.Format(cluster, "A") + string.Format(cluster, "B") + string.Format(cluster, "C") + "</clusters>");
+					Interface.Addin.IDataLoader loader = program.Page.SkillEmulator.DataLoader;
+					foreach (string name in new string[] { "Armor", "Clusters" })
+					{
+						Interface.Data.IDataItemLookup lookup = loader[name];
+						lookup.Initialise(folder);
+						lookup.PreLoadFile();
+						Assert.Equal(3, lookup.DataItems.Count());
+					}
+
+					Interface.Data.IDataItemLookup nanos = loader["Nanos"];
+					nanos.IndexItems.LoadAll();
+					nanos.PreLoadFile();
+					Assert.Equal("Improved Strength", nanos.FindItem("260001").Name);
+				}
+				finally
+				{
+					System.IO.Directory.Delete(folder, true);
+				}
+			}
+		}
 	}
 }
