@@ -18,7 +18,7 @@ Public Class Misc
 
         ' Positions above 31 return False.
         If Position = 31 Then
-            If (InputValue And &H80000000) = &H80000000 Then
+            If (InputValue And &H80000000L) = &H80000000L Then
                 bReturn = True
             End If
 
@@ -37,7 +37,7 @@ Public Class Misc
         Dim fso As New System.IO.FileStream(strFilePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
         Dim fbr As New System.IO.BinaryReader(fso)
 
-        Dim CurrentPosition As Int64 = 1
+        Dim CurrentPosition As Int64 = 0
         Dim FileLength As Int64 = fso.Length
 
         ' Skip an 8-byte header before the first length prefix.

@@ -223,7 +223,8 @@ Public Module ctree
             udtAODBindex.inulkey = 0
             udtAODBindex.iempchr = 0
             udtAODBindex.inumseg = 2
-            udtAODBindex.ridxnam = AddrOf(strIndexName)
+            ' The native name is a null-terminated string of narrow characters.
+            udtAODBindex.ridxnam = AddrOf(System.Text.Encoding.ASCII.GetBytes(strIndexName & Chr(0)))
             udtAODBindex.aidxnam = 0
             udtAODBindex.altseq = 0
             udtAODBindex.pvbyte = 0
@@ -295,17 +296,25 @@ Public Module ctree
             ' Index numbers follow the data file number, so the index is tfilno + 1. A significant
             ' length of 4 matches only the first key segment, the record type, so every record of
             ' that type is visited.
-            fCount = FirstInSet(CShort(udtAODBfile.tfilno + 1), strTempRec, AddrOf(rptr), 4)
+            ' Each buffer is pinned once for the whole export, and again only when a record
+            ' longer than the buffer makes a larger one.
+            Dim rptrAddr As Integer = AddrOf(rptr)
+            Dim arrAddr As Integer = AddrOf(arr)
+            fCount = FirstInSet(CShort(udtAODBfile.tfilno + 1), strTempRec, rptrAddr, 4)
             While (fCount = 0)
                 intReclen = GetVariableRecLength(udtAODBfile.tfilno)
-                intCode = ReadVariableLengthRec(udtAODBfile.tfilno, AddrOf(arr), intReclen)
+                If intReclen > arr.Length Then
+                    ReDim arr(intReclen - 1)
+                    arrAddr = AddrOf(arr)
+                End If
+                intCode = ReadVariableLengthRec(udtAODBfile.tfilno, arrAddr, intReclen)
                 If intCode = 0 Then
                     ' A record is written only when its read returns 0; a failed read is skipped
                     ' but still counted.
                     bw.Write(arr, 0, intReclen)
                 End If
                 lngCounter += 1
-                fCount = NextInSet(CShort(udtAODBfile.tfilno + 1), AddrOf(rptr))
+                fCount = NextInSet(CShort(udtAODBfile.tfilno + 1), rptrAddr)
             End While
             bw.Close()
             Export = lngCounter

@@ -50,7 +50,7 @@ namespace Tormeria.EmuTools {
 		public override string ToString() {
 			string level = string.Empty;
 			foreach(IEffect effect in effects) {
-				level = level + effect.ID.ToString() + "|" + effect.Value.ToString();
+				level = level + effect.ID.ToString() + "|" + effect.Value.ToString() + ";";
 			}
 			return level;
 		}

@@ -412,6 +412,8 @@ namespace Tormeria.EmuTools.Perks
                 GetDisplay().PerkOptions[i].OnCheckChanged +=
                     new EventHandler(PerksPage_CheckedChanged);
                 
+                GetDisplay().PerkOptions[i].GotFocus -= new EventHandler(PerksPage_GotFocus);
+                GetDisplay().PerkOptions[i].LostFocus -= new EventHandler(PerksPage_LostFocus);
                 GetDisplay().PerkOptions[i].GotFocus += new EventHandler(PerksPage_GotFocus);
                 GetDisplay().PerkOptions[i].LostFocus += new EventHandler(PerksPage_LostFocus);
 

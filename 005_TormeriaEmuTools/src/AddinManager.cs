@@ -37,6 +37,7 @@ namespace Tormeria.EmuTools
             Addins.Clear();
             StreamReader fileStreamReader = new StreamReader(Path.Combine(workingDirectory, ADDIN_DIR_FILE));
             string addinDirectory = Path.Combine(workingDirectory, fileStreamReader.ReadLine());
+            fileStreamReader.Close();
             string file = Path.Combine(workingDirectory, ADDIN_ITEMS_FILE);
             XmlDocument doc = new XmlDocument();
             doc.Load(file);
@@ -86,7 +87,7 @@ namespace Tormeria.EmuTools
             IAddinPage entry = null;
             if (Addins.Count > NextIndexer)
             {
-                entry = ((AddinEntry)Addins[NextIndexer]).CreateObject();
+                entry = ((AddinEntry)Addins.GetByIndex(NextIndexer)).CreateObject();
             }
             
             return entry;

@@ -208,11 +208,11 @@ namespace Tormeria.EmuTools.AIPerks
 		#region Data Saving
 		public XmlDocument SaveData()
 		{
-			int profession = ( (ListItem)GetDisplay().cbProfession.SelectedItem ).Value;
-			int qualityLevel = int.Parse( QL.Value.ToString() );
-			
 			if (!Initialised)
 				return null;
+
+			int profession = ( (ListItem)GetDisplay().cbProfession.SelectedItem ).Value;
+			int qualityLevel = int.Parse( QL.Value.ToString() );
 
 			StringBuilder sb = new StringBuilder();
 			XmlTextWriter xr = new XmlTextWriter(new StringWriter(sb));
@@ -436,6 +436,8 @@ namespace Tormeria.EmuTools.AIPerks
 				GetDisplay().PerkOptions[i].tip.SetToolTip(GetDisplay().PerkOptions[i].lblText, GetTipText(dataItem.QLs[i]));
 				GetDisplay().PerkOptions[i].tip.SetToolTip(GetDisplay().PerkOptions[i].checkBox1, GetTipText(dataItem.QLs[i]));
 				GetDisplay().PerkOptions[i].OnCheckChanged +=new EventHandler(PerksPage_CheckedChanged);
+				GetDisplay().PerkOptions[i].GotFocus -=new EventHandler(PerksPage_GotFocus);
+				GetDisplay().PerkOptions[i].LostFocus -=new EventHandler(PerksPage_LostFocus);
 				GetDisplay().PerkOptions[i].GotFocus +=new EventHandler(PerksPage_GotFocus);
 				GetDisplay().PerkOptions[i].LostFocus +=new EventHandler(PerksPage_LostFocus);
 

@@ -404,6 +404,7 @@ namespace Tormeria.EmuTools.Armor
 			presetsForm.btnApplyTier.Click +=new EventHandler(btnApplyTier_Click);
 
 			presetsForm.ShowDialog(GetDisplay());
+			presetsForm.Dispose();
 		}
 
 		private void btnApplyRK_Click(object sender, EventArgs e)
@@ -559,6 +560,7 @@ namespace Tormeria.EmuTools.Armor
 					item.ResumeLayout();
 				}
 			}
+			sf.Dispose();
 		}
 
 		private void btnDetailed_Click(object sender, EventArgs e)

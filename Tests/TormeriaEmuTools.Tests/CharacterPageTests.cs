@@ -29,6 +29,31 @@ namespace Tormeria.EmuTools.Tests
 		}
 
 		[Fact]
+		public void AddinManager_HandsOnTheAddinsInOrder_WhateverGapsTheOrdersLeave()
+		{
+			string folder = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName());
+			System.IO.Directory.CreateDirectory(folder);
+			try
+			{
+				System.IO.File.WriteAllText(System.IO.Path.Combine(folder, "addindirectory"), AppDomain.CurrentDomain.BaseDirectory + "\n");
+				System.IO.File.WriteAllText(System.IO.Path.Combine(folder, "addins.xml"), "<addins>"
+					+ "<addin assembly=\"TormeriaEmuTools.exe\" typename=\"Tormeria.EmuTools.DefaultPage\" order=\"0\"/>"
+					+ "<addin assembly=\"TormeriaEmuToolsAIPerks.dll\" typename=\"Tormeria.EmuTools.AIPerks.PerksPage\" order=\"5\"/>"
+					+ "<addin assembly=\"TormeriaEmuToolsPerks.dll\" typename=\"Tormeria.EmuTools.Perks.PerksPage\" order=\"2\"/></addins>");
+				AddinManager addins = new AddinManager(folder);
+				addins.LoadAddins();
+				Assert.Equal("Character", addins.GetDefaultPage().Title);
+				Assert.Equal("Perks", addins.NextAddin().Title);
+				Assert.Equal("AI Perks", addins.NextAddin().Title);
+				Assert.Null(addins.NextAddin());
+			}
+			finally
+			{
+				System.IO.Directory.Delete(folder, true);
+			}
+		}
+
+		[Fact]
 		public void ChoosingBreedProfessionAndLevel_UpdatesIpTitleLifeAndNano()
 		{
 			using (Running program = new Running())
