@@ -235,7 +235,6 @@ namespace Tormeria.EmuTools.Data.Generic
 							return false;
 					}
 					Found = true;
-					continue;
 				}
 				if (!Found)
 					return false;

@@ -305,7 +305,6 @@ namespace Tormeria.EmuTools.Data.Generic
 						}
 					}
 					found = true;
-					continue;
 				}
 
 				if(found == false)
