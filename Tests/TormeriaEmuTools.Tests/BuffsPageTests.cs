@@ -41,6 +41,21 @@ namespace Tormeria.EmuTools.Tests
 			return null;
 		}
 
+		/// <summary>Answers the next skill dialog by adding these skills and pressing OK.</summary>
+		private static void WhenAdding(params string[] skills)
+		{
+			Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
+			{
+				ListBox available = Running.Find<ListBox>(adder, "lstNot");
+				foreach (string skill in skills)
+				{
+					available.SelectedIndex = available.FindStringExact(skill);
+					Click(adder, "btnAdd");
+				}
+				adder.btnSearch.PerformClick();
+			});
+		}
+
 		/// <summary>Set Nano Buffs: picks each nano as caster or target and applies it.</summary>
 		private static void SetNanoBuffs(Running program, Action<ProfNanoForm> pick, string remove)
 		{
@@ -144,13 +159,7 @@ namespace Tormeria.EmuTools.Tests
 							edit.lstBuffs.SelectedIndex = edit.lstBuffs.FindStringExact("Party Buffs");
 							Click(edit, "btnAdd");
 							Running.Find<TextBox>(edit, "txtName").Text = "Test Buff";
-							Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
-							{
-								ListBox skills = Running.Find<ListBox>(adder, "lstNot");
-								skills.SelectedIndex = skills.FindStringExact("Treatment");
-								Click(adder, "btnAdd");
-								adder.btnSearch.PerformClick();
-							});
+							WhenAdding("Treatment");
 							Click(edit, "btnEffects");
 							Running.Enter((ItemSelectEx)Running.Find<Control>(edit, "itemSelectInnerPane1").Controls[0], 7);
 							Click(edit, "btnSave");
@@ -173,31 +182,15 @@ namespace Tormeria.EmuTools.Tests
 							Click(edit, "btnAdd");
 							Click(edit, "btnDelete");
 							Assert.NotEqual(-1, edit.lstBuffs.FindStringExact("Party Buffs"));
-							Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
-							{
-								ListBox skills = Running.Find<ListBox>(adder, "lstNot");
-								skills.SelectedIndex = skills.FindStringExact("Stamina");
-								Click(adder, "btnAdd");
-								adder.btnSearch.PerformClick();
-							});
+							WhenAdding("Stamina");
 							Click(edit, "btnEffects");
 							bool asked = false;
-							Timer answer = new Timer();
-							answer.Interval = 50;
-							answer.Tick += delegate
+							Running.WhenShown("Close", delegate(Form box)
 							{
-								foreach (Form open in Application.OpenForms)
-									if (open.Text == "Close" && open.Visible)
-									{
-										answer.Stop();
-										asked = true;
-										open.DialogResult = DialogResult.Yes;
-										return;
-									}
-							};
-							answer.Start();
+								asked = true;
+								box.DialogResult = DialogResult.Yes;
+							});
 							Click(edit, "btnClose");
-							answer.Stop();
 							Assert.True(asked);
 						});
 						select.btnEdit.PerformClick();
@@ -226,16 +219,7 @@ namespace Tormeria.EmuTools.Tests
 		{
 			using (Running program = new Running())
 			{
-				Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
-				{
-					ListBox available = Running.Find<ListBox>(adder, "lstNot");
-					foreach (string skill in new string[] { "Strength", "Pistol" })
-					{
-						available.SelectedIndex = available.FindStringExact(skill);
-						Click(adder, "btnAdd");
-					}
-					adder.btnSearch.PerformClick();
-				});
+				WhenAdding("Strength", "Pistol");
 				TabPage page = program.Tab("Buffs");
 				Click(page, "btnAdHoc");
 				Control viewer = Running.Find<Panel>(page, "panBuffViewer");
@@ -253,13 +237,7 @@ namespace Tormeria.EmuTools.Tests
 			using (Running program = new Running())
 			{
 				SetNanoBuffs(program, delegate(ProfNanoForm picker) { Pick(picker, "Soldier", "Battle Focus", false); }, null);
-				Running.WhenShown<SkillAdder>(delegate(SkillAdder adder)
-				{
-					ListBox available = Running.Find<ListBox>(adder, "lstNot");
-					available.SelectedIndex = available.FindStringExact("Stamina");
-					Click(adder, "btnAdd");
-					adder.btnSearch.PerformClick();
-				});
+				WhenAdding("Stamina");
 				Click(program.Tab("Buffs"), "btnAdHoc");
 				Running.Enter((ItemSelectEx)Running.Find<Panel>(program.Tab("Buffs"), "panBuffViewer").Controls[3], 4);
 				saved = ((ISaveData)program.Addins["Buffs"]).SaveData();

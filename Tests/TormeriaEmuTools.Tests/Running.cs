@@ -130,16 +130,27 @@ namespace Tormeria.EmuTools.Tests
 		/// <summary>Answers the next modal dialog of type T once it is shown.</summary>
 		public static void WhenShown<T>(Action<T> answer) where T : Form
 		{
+			WhenShown(delegate(Form open) { return open is T; }, delegate(Form open) { answer((T)open); });
+		}
+
+		/// <summary>Answers the next modal dialog with this title, such as a message box, once it is shown.</summary>
+		public static void WhenShown(string title, Action<Form> answer)
+		{
+			WhenShown(delegate(Form open) { return open.Text == title; }, answer);
+		}
+
+		private static void WhenShown(Predicate<Form> shown, Action<Form> answer)
+		{
 			Timer timer = new Timer();
 			timer.Interval = 50;
 			timer.Tick += delegate(object sender, EventArgs e)
 			{
 				foreach (Form open in Application.OpenForms)
 				{
-					if (open is T && open.Visible)
+					if (shown(open) && open.Visible)
 					{
 						timer.Stop();
-						answer((T)open);
+						answer(open);
 						return;
 					}
 				}
