@@ -1368,8 +1368,7 @@ Public Class Lookup
             ' Only these three stored names contain a slash pair, so only attributes 62, 54 and 75
             ' change, to "ClanTokens", "Level" and "OmniTokens". AttributeNum still needs the full
             ' stored form, so AttributeNum("Level") returns -1.
-            Dim Answer As String = Result.Replace("Alignment/ClanTokens", "ClanTokens").Replace("Level/NCUCost", "Level").Replace("Strain/OmniTokens", "OmniTokens")
-            Return Answer
+            Return Result.Replace("Alignment/ClanTokens", "ClanTokens").Replace("Level/NCUCost", "Level").Replace("Strain/OmniTokens", "OmniTokens")
         End If
     End Function
 
@@ -1447,8 +1446,8 @@ Public Class Lookup
                         If Temp <> "" Then Temp = Temp & ", "
                         ' An unnamed bit gives Nothing here, which the <> "" test treats as empty,
                         ' so the "Feature_N" branch is taken.
-                        If CStr(FeatureNames(CInt(Loop1))) <> "" Then
-                            Temp = Temp & CStr(FeatureNames(CInt(Loop1)))
+                        If CStr(FeatureNames(Loop1)) <> "" Then
+                            Temp = Temp & CStr(FeatureNames(Loop1))
                         Else
                             Temp = Temp & "Feature_" & CStr(Loop1)
                         End If
@@ -1483,14 +1482,10 @@ Public Class Lookup
         Return CStr(FlagNames(Pos))
     End Function
 
-    ''' <summary>
-    ''' FuncNum is already an Integer, so the CInt does not change it, and no overflow is possible
-    ''' here.
-    ''' </summary>
     Public Function FuncName(ByVal FuncNum As Integer) As String
         'Returns the name for FuncNum (or 'Func_NUM' if none found.)
 
-        Dim Name As String = CStr(FunctionNames(CInt(FuncNum)))
+        Dim Name As String = CStr(FunctionNames(FuncNum))
 
         If Name = "" Then Name = "Func_" & FuncNum
 
@@ -1504,7 +1499,7 @@ Public Class Lookup
     Public Function OnName(ByVal EventNum As Long) As String
         'Returns the name for EventNum (or 'On_NUM' if none found.)
 
-        Dim Name As String = CStr(OnNames(CInt((EventNum))))
+        Dim Name As String = CStr(OnNames(CInt(EventNum)))
 
         If Name = "" Then Name = "On_" & EventNum
 
@@ -1520,7 +1515,7 @@ Public Class Lookup
     Public Function OpName(ByVal OpNum As Long) As String
         'Returns the name for OpNum (or 'Op_NUM' if none found.)
 
-        Dim Name As String = CStr(OperatorNames(CInt((OpNum))))
+        Dim Name As String = CStr(OperatorNames(CInt(OpNum)))
 
         If Name = "" Then Name = "Op_" & OpNum
 
