@@ -101,7 +101,7 @@ Public Module ctree
         End Function
 
         Public Function SplitImages(ByVal strInputFile As String, ByVal strOutputPath As String)
-            Dim btArray As Byte(), intTemp As Integer
+            Dim btArray As Byte(), intLength As Integer
 
             Dim fs As New FileStream(strInputFile, FileMode.Open)
             Dim br As BinaryReader = New BinaryReader(fs)
@@ -110,7 +110,7 @@ Public Module ctree
                 ' payload.
                 btArray = br.ReadBytes(4)
                 Dim intIdent As Integer = br.ReadInt32
-                intTemp = br.ReadInt32
+                intLength = br.ReadInt32
                 Dim intCurPos As Integer = CInt(br.BaseStream.Position)
                 btArray = br.ReadBytes(12)
                 btArray = br.ReadBytes(6)
@@ -119,26 +119,26 @@ Public Module ctree
                 ' Compares the 4 bytes at payload offset 18 with a fixed value to pick the
                 ' extension; anything else is written as PNG.
                 If br.ReadInt32 = 1179207242 Then
-                    ' Steps back to payload offset 12, so intTemp - 12 bytes are written: a length
+                    ' Steps back to payload offset 12, so intLength - 12 bytes are written: a length
                     ' of 5012 gives a 5000-byte file.
                     br.BaseStream.Seek(-10, SeekOrigin.Current)
                     ' The path is concatenated directly, so strOutputPath must end with a
                     ' separator.
                     Dim fsOut As New FileStream(strOutputPath & intIdent.ToString & ".jfif", FileMode.Create)
                     Dim bw As New BinaryWriter(fsOut)
-                    bw.Write(br.ReadBytes(intTemp - 12))
+                    bw.Write(br.ReadBytes(intLength - 12))
                     fsOut.Close()
                     bw.Close()
                 Else
                     br.BaseStream.Seek(-10, SeekOrigin.Current)
                     Dim fsOut As New FileStream(strOutputPath & intIdent.ToString & ".png", FileMode.Create)
                     Dim bw As New BinaryWriter(fsOut)
-                    bw.Write(br.ReadBytes(intTemp - 12))
+                    bw.Write(br.ReadBytes(intLength - 12))
                     fsOut.Close()
                     bw.Close()
                 End If
                 ' Seeking from the payload start aligns the next entry however much was read.
-                br.BaseStream.Seek(intCurPos + intTemp, SeekOrigin.Begin)
+                br.BaseStream.Seek(intCurPos + intLength, SeekOrigin.Begin)
             End While
             fs.Close()
             br.Close()
@@ -147,7 +147,7 @@ Public Module ctree
         Private Sub RipMeshes(ByVal inputfile As String, ByVal outputfile As String)
 
 
-            Dim intTemp As Integer
+            Dim intMatched As Integer
             Dim b As Byte, arr As Byte(), lngPercent As Integer
 
             Dim fs As New FileStream(inputfile, FileMode.Open)
@@ -176,21 +176,21 @@ Public Module ctree
                     ' Any byte outside the sequence resets the state, and a "T" is checked first,
                     ' so it restarts the match.
                     If b = &H54 Then ' "T"
-                        intTemp = 1
-                    ElseIf intTemp = 1 AndAlso b = &H69 Then ' "i"
-                        intTemp = 2
-                    ElseIf intTemp = 2 AndAlso b = &HF Then
-                        intTemp = 3
-                    ElseIf intTemp = 3 AndAlso b = 0 Then
+                        intMatched = 1
+                    ElseIf intMatched = 1 AndAlso b = &H69 Then ' "i"
+                        intMatched = 2
+                    ElseIf intMatched = 2 AndAlso b = &HF Then
+                        intMatched = 3
+                    ElseIf intMatched = 3 AndAlso b = 0 Then
                         ' After the match, 13 bytes are skipped and the next Int32 is taken as the
                         ' referenced ident.
                         arr = br.ReadBytes(13)
-                        Dim IdentXXXBlob As Integer = br.ReadInt32
-                        sw.WriteLine(BlobId.ToString & "," & IdentXXXBlob.ToString)
+                        Dim ReferencedIdent As Integer = br.ReadInt32
+                        sw.WriteLine(BlobId.ToString & "," & ReferencedIdent.ToString)
 
-                        intTemp = 0
+                        intMatched = 0
                     Else
-                        intTemp = 0
+                        intMatched = 0
                     End If
                 End While
                 ' The reads after a match can run past the record end, so this realigns to the
@@ -275,7 +275,7 @@ Public Module ctree
             Return BitConverter.ToInt32(Bytes, 0)
         End Function
         Private Function Export(ByVal strPath As String, ByVal lngRecType As Integer) As Integer
-            Dim strTempRec As New DWORDKey
+            Dim udtTarget As New DWORDKey
             Dim lngCounter As Integer
             Dim fs As New FileStream(strPath, FileMode.Create)
             Dim bw As BinaryWriter = New BinaryWriter(fs)
@@ -287,9 +287,7 @@ Public Module ctree
             Dim fCount As Short = 0
             ' The key stores the record type big-endian, so on a little-endian host a type of 1 is
             ' searched as &H01000000.
-            Dim lngTempType As Integer = SwapEndian(lngRecType)
-
-            strTempRec.Bytes = lngTempType
+            udtTarget.Bytes = SwapEndian(lngRecType)
             ' VB bounds are inclusive, so this buffer holds 1,000,001 bytes.
             Dim arr(1000000) As Byte
             Dim rptr As String = ""
@@ -300,7 +298,7 @@ Public Module ctree
             ' longer than the buffer makes a larger one.
             Dim rptrAddr As Integer = AddrOf(rptr)
             Dim arrAddr As Integer = AddrOf(arr)
-            fCount = FirstInSet(CShort(udtAODBfile.tfilno + 1), strTempRec, rptrAddr, 4)
+            fCount = FirstInSet(CShort(udtAODBfile.tfilno + 1), udtTarget, rptrAddr, 4)
             While (fCount = 0)
                 intReclen = GetVariableRecLength(udtAODBfile.tfilno)
                 If intReclen > arr.Length Then
