@@ -67,9 +67,7 @@ namespace Tormeria.EmuTools
 		{
 			SizeF textSize = g.MeasureString(drawText, this.Font);
 
-			Size parentSize = textSize.ToSize();
-
-			this.Size = parentSize;
+			this.Size = textSize.ToSize();
 
 			g.DrawString(drawText, this.Font, SystemBrushes.ControlText, 0, 0);
 		}

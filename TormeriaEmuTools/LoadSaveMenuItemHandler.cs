@@ -19,16 +19,16 @@ namespace Tormeria.EmuTools {
             menu.MenuItems.Add(menuSave);
             menuSave.Click += new EventHandler(menuSave_Click);
 
-            MenuItem menuSeperator = new MenuItem("-");
-            menu.MenuItems.Add(menuSeperator);
+            MenuItem menuSeparator = new MenuItem("-");
+            menu.MenuItems.Add(menuSeparator);
 
             MenuItem menuClear = new MenuItem("Clear");
             menu.MenuItems.Add(menuClear);
             menuClear.Click += new EventHandler(menuClear_Click);
             
             if (saveData is Interface.Addin.IAddinPage) {
-                menuSeperator = new MenuItem("-");
-                menu.MenuItems.Add(menuSeperator);
+                menuSeparator = new MenuItem("-");
+                menu.MenuItems.Add(menuSeparator);
 
                 MenuItem menuView = new MenuItem("View");
                 menu.MenuItems.Add(menuView);
