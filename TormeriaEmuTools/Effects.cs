@@ -48,11 +48,11 @@ namespace Tormeria.EmuTools {
 		}
 
 		public override string ToString() {
-			string level = string.Empty;
+			string text = string.Empty;
 			foreach(IEffect effect in effects) {
-				level = level + effect.ID.ToString() + "|" + effect.Value.ToString() + ";";
+				text = text + effect.ID.ToString() + "|" + effect.Value.ToString() + ";";
 			}
-			return level;
+			return text;
 		}
 	}
 }

@@ -126,27 +126,27 @@ namespace Tormeria.EmuTools {
 				Key = "null";
 				return;
 			}
-			string level = qlRange.Count().ToString();
+			string key = qlRange.Count().ToString();
 			for(int i = 0; i < qlRange.Count(); i++) {
 				IItemQL ql = qlRange[i];
-				level = level + "|" + ql.Effects.Count().ToString();
-				level = level + "|" + ql.Requirements.Count().ToString();
+				key = key + "|" + ql.Effects.Count().ToString();
+				key = key + "|" + ql.Requirements.Count().ToString();
 
 				for(int j = 0; j < ql.Effects.Count(); j++) {
 					IEffect effect = ql.Effects[j];
-					level = level + "|" + effect.ID.ToString();
-					level = level + "|" + effect.Value.ToString();
+					key = key + "|" + effect.ID.ToString();
+					key = key + "|" + effect.Value.ToString();
 				}
 
 				for(int j = 0; j < ql.Requirements.Count(); j++) {
 					IRequirement requirement = ql.Requirements[j];
-					level = level + "|" + requirement.ID.ToString();
-					level = level + "|" + requirement.Value.ToString();
-					level = level + "|" + requirement.Operator;
-					level = level + "|" + requirement.ChildOperator;
+					key = key + "|" + requirement.ID.ToString();
+					key = key + "|" + requirement.Value.ToString();
+					key = key + "|" + requirement.Operator;
+					key = key + "|" + requirement.ChildOperator;
 				}
 			}
-			Key = level;
+			Key = key;
 		}
 	}
 }

@@ -12,9 +12,9 @@ namespace Tormeria.EmuTools {
 		}
 
 		public IRequirement GetByID(int ID) {
-			foreach(IRequirement e in requirements) {
-				if(e.ID == ID) {
-					return e;
+			foreach(IRequirement r in requirements) {
+				if(r.ID == ID) {
+					return r;
 				}
 			}
 			return null;
