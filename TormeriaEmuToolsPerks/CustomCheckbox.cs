@@ -25,7 +25,7 @@ namespace Tormeria.EmuTools.Perks
 			// Required for Windows Form Designer support
 			//
 			InitializeComponent();
-            checkBox1.CheckedChanged += new EventHandler(checkBox1_CheckStateChanged);
+            checkBox1.CheckedChanged += new EventHandler(checkBox1_CheckedChanged);
             checkBox1.GotFocus += new EventHandler(checkBox1_GotFocus);
             checkBox1.LostFocus += new EventHandler(checkBox1_LostFocus);
 		}
@@ -104,7 +104,7 @@ namespace Tormeria.EmuTools.Perks
         }
         #endregion
 
-        private void checkBox1_CheckStateChanged(object sender, EventArgs e)
+        private void checkBox1_CheckedChanged(object sender, EventArgs e)
         {
             if (OnCheckChanged != null)
                 OnCheckChanged(this, e);

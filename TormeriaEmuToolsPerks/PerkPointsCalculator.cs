@@ -42,7 +42,7 @@ namespace Tormeria.EmuTools.Perks
             if (level < 10)
                 newPoints = 0;
             else if (level < 201)
-                newPoints = (int)Math.Floor((double)level / 10.0);
+                newPoints = (int)Math.Floor(level / 10.0);
             else
                 newPoints = 20 + (level - 200);
 

@@ -243,8 +243,7 @@ namespace Tormeria.EmuTools.Perks
             string level = doc.DocumentElement.Attributes["level"].InnerText;
             foreach (ListItem item in GetDisplay().cbProfession.Items)
             {
-                int val = item.Value;
-                if (val.ToString() == profession)
+                if (item.Value.ToString() == profession)
                 {
                     GetDisplay().cbProfession.SelectedItem = item;
                     break;
@@ -445,7 +444,7 @@ namespace Tormeria.EmuTools.Perks
             ret.Append(Environment.NewLine);
             for (int i = 0; i < ql.Requirements.Count(); i++)
             {
-                IRequirement req = (IRequirement)ql.Requirements[i];
+                IRequirement req = ql.Requirements[i];
                 if (i == 0)
                     ret.Append("Requirements:");
                 ret.Append(Environment.NewLine);
@@ -496,27 +495,27 @@ namespace Tormeria.EmuTools.Perks
             GetDisplay().lstPerks.SelectedIndexChanged -= new EventHandler(lstPerks_SelectedIndexChanged);
             int selIndex = GetDisplay().lstPerks.SelectedIndex;
             ItemQLs qls;
-            String zzz;
+            String prefix;
 
             foreach (ListItemString item in list)
             {
                 // A perk no longer taken is not in Perks, and gets its plain name back.
                 qls = (ItemQLs)perkPoints.Perks[item.Value];
-                zzz = string.Empty;
+                prefix = string.Empty;
                 if (item.Name.StartsWith("(Gen"))
-                    zzz = "(Gen) ";
+                    prefix = "(Gen) ";
                 if (qls != null && qls.Count() > 0)
                 {
                     item.Name = item.Value + " (" + qls.Count() + ")";
                 }
                 else
                     item.Name = item.Value;
-                item.Name = zzz + item.Name;
+                item.Name = prefix + item.Name;
             }
 
-            CurrencyManager x = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
-            if (x != null)
-                x.Refresh();
+            CurrencyManager currencyManager = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
+            if (currencyManager != null)
+                currencyManager.Refresh();
             GetDisplay().lstPerks.SelectedIndex = selIndex;
             GetDisplay().lstPerks.SelectedIndexChanged += new EventHandler(lstPerks_SelectedIndexChanged);
             // End refresh
@@ -549,17 +548,17 @@ namespace Tormeria.EmuTools.Perks
 
         private void SetPerkOption(int iOption, bool enabled)
         {
-            if (!perkPoints.Perks.ContainsKey((object)dataItem.Name) && !enabled)
+            if (!perkPoints.Perks.ContainsKey(dataItem.Name) && !enabled)
                 return;
 
-            if (!perkPoints.Perks.ContainsKey((object)dataItem.Name))
-                perkPoints.Perks.Add((object)dataItem.Name, (object)new ItemQLs());
+            if (!perkPoints.Perks.ContainsKey(dataItem.Name))
+                perkPoints.Perks.Add(dataItem.Name, new ItemQLs());
 
-            ItemQLs qls = (ItemQLs)perkPoints.Perks[(object)dataItem.Name];
+            ItemQLs qls = (ItemQLs)perkPoints.Perks[dataItem.Name];
             qls.Clear();
             iOption = enabled ? iOption : iOption - 1;
             for (int i = 0; i <= iOption; ++i)
-                qls.Add((IItemQL)dataItem.QLs[i]);
+                qls.Add(dataItem.QLs[i]);
             ShowPerkOptions();
             ShowPoints();
         }
@@ -596,8 +595,7 @@ namespace Tormeria.EmuTools.Perks
             if (skillEmulator.ConfigSettings["filtercharsettings"].Value == "1")
             {
                 int profId = skillEmulator.Character.Profession;
-                ListItem prof = new ListItem(skillEmulator.Professions[profId].Name, skillEmulator.Professions[profId].ID);
-                GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(prof.Name, 0);
+                GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(skillEmulator.Professions[profId].Name, 0);
             }
         }
 
@@ -605,8 +603,7 @@ namespace Tormeria.EmuTools.Perks
         {
             if (skillEmulator.ConfigSettings["filtercharsettings"].Value == "1")
             {
-                int level = skillEmulator.Character.Level;
-                QL.Value = level;
+                QL.Value = skillEmulator.Character.Level;
             }
         }
 	}
