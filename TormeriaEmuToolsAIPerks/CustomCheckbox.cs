@@ -16,7 +16,7 @@ namespace Tormeria.EmuTools.AIPerks
 		{
 			// This call is required by the Windows.Forms Designer.
 			InitializeComponent();			
-            checkBox1.CheckedChanged +=new EventHandler(checkBox1_CheckStateChanged);
+            checkBox1.CheckedChanged +=new EventHandler(checkBox1_CheckedChanged);
 			checkBox1.GotFocus +=new EventHandler(checkBox1_GotFocus);
 			checkBox1.LostFocus +=new EventHandler(checkBox1_LostFocus);
         }
@@ -46,7 +46,7 @@ namespace Tormeria.EmuTools.AIPerks
 				checkBox1.Checked = value;
 			}
 		}
-		private void checkBox1_CheckStateChanged(object sender, EventArgs e)
+		private void checkBox1_CheckedChanged(object sender, EventArgs e)
 		{
 			if (OnCheckChanged != null)
 				OnCheckChanged(this, e);

@@ -24,11 +24,9 @@ namespace Tormeria.EmuTools.AIPerks
 		}
 		public void SetLevel(int level)
 		{
-			int calcpointsint = level;
-
-			if(calcpointsint != points)
+			if(level != points)
 			{
-				points = calcpointsint;
+				points = level;
 				if(OnPointsChange != null)
 					OnPointsChange(this, new EventArgs());
 			}

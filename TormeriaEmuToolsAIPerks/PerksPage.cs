@@ -248,8 +248,7 @@ namespace Tormeria.EmuTools.AIPerks
 			string levelStr = doc.DocumentElement.Attributes["level"].InnerText;
 			foreach(ListItem item in GetDisplay().cbProfession.Items)
 			{
-				int data = item.Value;
-				if(data.ToString() == professionStr)
+				if(item.Value.ToString() == professionStr)
 				{
 					GetDisplay().cbProfession.SelectedItem = item;
 					break;
@@ -405,31 +404,31 @@ namespace Tormeria.EmuTools.AIPerks
 			for(int i=0; i < dataItem.QLs.Count(); i++)
 			{
 				GetDisplay().PerkOptions[i].OnCheckChanged -=new EventHandler(PerksPage_CheckedChanged);
-				bool isDependentOnLevel = false;
-				bool isDependentOnProf = false;
+				bool levelSupported = false;
+				bool professionSupported = false;
 				bool hasProfessionRequirement = false;
 				for(int j=0; j<dataItem.QLs[i].Requirements.Count(); j++)
 				{
 					IRequirement requirement = dataItem.QLs[i].Requirements[j];
-					if (requirement.ID == professionReq && !isDependentOnProf)
+					if (requirement.ID == professionReq && !professionSupported)
 					{
-						isDependentOnProf = SupportsProfession(requirement);
+						professionSupported = SupportsProfession(requirement);
 						hasProfessionRequirement = true;
 					}
-					else if (requirement.ID == levelReq && !isDependentOnLevel)
+					else if (requirement.ID == levelReq && !levelSupported)
 					{
-						isDependentOnLevel = SupportsLevel(requirement);						
+						levelSupported = SupportsLevel(requirement);						
 					}
 				}
 
-				bool isDependentOnBreed = SupportsBreed(dataItem.QLs[i].Requirements);
+				bool breedSupported = SupportsBreed(dataItem.QLs[i].Requirements);
 
 				// Hidden when a profession requirement is not met, otherwise shown if the breed fits
-				bool show = (!isDependentOnProf && hasProfessionRequirement) ? false : isDependentOnBreed;
+				bool show = (!professionSupported && hasProfessionRequirement) ? false : breedSupported;
 
 				GetDisplay().PerkOptions[i].Visible = show;
 
-				GetDisplay().PerkOptions[i].Enabled = isDependentOnLevel;
+				GetDisplay().PerkOptions[i].Enabled = levelSupported;
 				GetDisplay().PerkOptions[i].Text = dataItem.Name + " " + (i+1).ToString();
 				GetDisplay().PerkOptions[i].Checked = IsChecked(dataItem, i) ;
 				GetDisplay().tip.SetToolTip(GetDisplay().PerkOptions[i], GetTipText(dataItem.QLs[i]));
@@ -460,7 +459,7 @@ namespace Tormeria.EmuTools.AIPerks
 				if(sb.Length == 0)
 					sb.Append("Effects:");
 				sb.Append(Environment.NewLine);
-				sb.Append (Lookup.AttributeName(effect.ID) + " " + Lookup.AttributeValue((long)effect.ID, (long)effect.Value));
+				sb.Append (Lookup.AttributeName(effect.ID) + " " + Lookup.AttributeValue(effect.ID, effect.Value));
 			}
 			if(sb.Length > 0)
 				sb.Append(Environment.NewLine);
@@ -492,7 +491,7 @@ namespace Tormeria.EmuTools.AIPerks
 							sb.Append(Lookup.AttributeName(int.Parse(requirement.Operator)));
 							break;
 					}
-					sb.Append(Lookup.AttributeValue((long)requirement.ID, (long)requirement.Value));
+					sb.Append(Lookup.AttributeValue(requirement.ID, requirement.Value));
 				}
 			}
 			return sb.ToString();
@@ -513,7 +512,7 @@ namespace Tormeria.EmuTools.AIPerks
 		{
 			// Update Items
 			GetDisplay().lstPerks.SelectedIndexChanged -= new EventHandler(lstPerks_SelectedIndexChanged);
-			int i = GetDisplay().lstPerks.SelectedIndex;
+			int selectedIndex = GetDisplay().lstPerks.SelectedIndex;
 			foreach(ListItemString listItem in list)
 			{
 				// A perk no longer taken is not in Perks, and gets its plain name back.
@@ -531,9 +530,9 @@ namespace Tormeria.EmuTools.AIPerks
 					listItem.Name =	listItem.Value;
 				listItem.Name = gen + listItem.Name;
 			}
-			CurrencyManager m = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
-			if(m != null) m.Refresh();
-			GetDisplay().lstPerks.SelectedIndex = i;
+			CurrencyManager currencyManager = (CurrencyManager)GetDisplay().lstPerks.BindingContext[list];
+			if(currencyManager != null) currencyManager.Refresh();
+			GetDisplay().lstPerks.SelectedIndex = selectedIndex;
 			GetDisplay().lstPerks.SelectedIndexChanged += new EventHandler(lstPerks_SelectedIndexChanged);
 		}
 		#endregion
@@ -639,8 +638,7 @@ namespace Tormeria.EmuTools.AIPerks
 			if(skillEmulator.ConfigSettings["filtercharsettings"].Value == "1" )
 			{
 				int profID = skillEmulator.Character.Profession;
-				ListItem listItem = new ListItem(skillEmulator.Professions[profID].Name, skillEmulator.Professions[profID].ID);
-				GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(listItem.Name, 0);
+				GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(skillEmulator.Professions[profID].Name, 0);
 			}
 		}
 		private void Character_OnBreedChanged(object sender, EventArgs e)
@@ -648,16 +646,14 @@ namespace Tormeria.EmuTools.AIPerks
 			if(skillEmulator.ConfigSettings["filtercharsettings"].Value == "1" )
 			{
 				int breedID = skillEmulator.Character.Race;
-				ListItem listItem = new ListItem(skillEmulator.Breeds[breedID].Name, skillEmulator.Breeds[breedID].ID);
-				GetDisplay().cbBreed.SelectedIndex = GetDisplay().cbBreed.FindStringExact(listItem.Name, 0);
+				GetDisplay().cbBreed.SelectedIndex = GetDisplay().cbBreed.FindStringExact(skillEmulator.Breeds[breedID].Name, 0);
 			}
 		}
 		private void Character_OnLevelChanged(object sender, EventArgs e)
 		{
 			if(skillEmulator.ConfigSettings["filtercharsettings"].Value == "1" )
 			{
-				int level = skillEmulator.Character.Level;
-				QL.Value = level;
+				QL.Value = skillEmulator.Character.Level;
 			}
 		}
 
