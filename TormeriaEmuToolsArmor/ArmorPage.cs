@@ -107,7 +107,7 @@ namespace Tormeria.EmuTools.Armor
 				}
 				else
 				{
-					effects.Add((IEffect)new Effect(id, sourceEffects.GetByID(id).Value));
+					effects.Add(new Effect(id, sourceEffects.GetByID(id).Value));
 				}
 			}
 		}
@@ -266,7 +266,6 @@ namespace Tormeria.EmuTools.Armor
 			string slot;
 			string name;
 			string ql;
-			ArmorItem[] currentArmorItems = GetDisplay().ArmorItems;
 			ArmorItem currentArmorItem;
 			foreach(XmlNode node in doc.DocumentElement.ChildNodes)
 			{
@@ -324,31 +323,31 @@ namespace Tormeria.EmuTools.Armor
 			// an indexing error doesn't occur when the alternate indexing
 			// items are called.
 			lookup.AlternateIndexItems.Profesion = selection.Name;
-			ArmorItem af;
+			ArmorItem armorItem;
 			IDataItem dataItem;
 			IItemQL itemQL;
 			for(int i=0; i<slots.Length; i++)
 			{
-				af = GetDisplay().ArmorItems[i];
+				armorItem = GetDisplay().ArmorItems[i];
 				dataItem = null;
 				itemQL = null;
-				if(af.SelectedItem != null && af.SelectedQL != null)
+				if(armorItem.SelectedItem != null && armorItem.SelectedQL != null)
 				{
-					dataItem = af.SelectedItem;
-					itemQL = af.SelectedQL;
+					dataItem = armorItem.SelectedItem;
+					itemQL = armorItem.SelectedQL;
 				}
 			
-				af.ItemSlot = lookup.AlternateIndexItems.Slots[slots[i]];
+				armorItem.ItemSlot = lookup.AlternateIndexItems.Slots[slots[i]];
 
-				if(!ArmorSlotItems.ContainsKey(af.Slot))
+				if(!ArmorSlotItems.ContainsKey(armorItem.Slot))
 				{
-					ArmorSlotItems.Add(af.Slot, af);
+					ArmorSlotItems.Add(armorItem.Slot, armorItem);
 				}
 
 				if(dataItem != null && itemQL != null)
 				{
-					af.Find(dataItem.Name);
-					af.SetQL(itemQL.QL);
+					armorItem.Find(dataItem.Name);
+					armorItem.SetQL(itemQL.QL);
 				}
 			}
 		}
@@ -371,7 +370,7 @@ namespace Tormeria.EmuTools.Armor
 				ArrayList comboboxItems = new ArrayList();
 				foreach(XmlNode itemNode in node.ChildNodes)
 				{
-					ListItemString li = new ListItemString(itemNode.InnerText, ((XmlNode)itemNode.Attributes["value"]).InnerText);
+					ListItemString li = new ListItemString(itemNode.InnerText, itemNode.Attributes["value"].InnerText);
 					comboboxItems.Add(li);
 				}
 
@@ -391,13 +390,13 @@ namespace Tormeria.EmuTools.Armor
 				count++;
 			}
 
-			ArrayList prodlist = new ArrayList();
-			prodlist.Add("None Selected");
+			ArrayList professions = new ArrayList();
+			professions.Add("None Selected");
 			foreach(int id in skillEmulator.Professions.GetIDs())
 			{
-				prodlist.Add(skillEmulator.Professions[id].Name);
+				professions.Add(skillEmulator.Professions[id].Name);
 			}
-			presetsForm.cbProfession.DataSource = prodlist;
+			presetsForm.cbProfession.DataSource = professions;
 
 			presetsForm.btnApplyRK.Click +=new EventHandler(btnApplyRK_Click);
 			presetsForm.btnApplySL.Click +=new EventHandler(btnApplySL_Click);
@@ -599,8 +598,7 @@ namespace Tormeria.EmuTools.Armor
 			if(skillEmulator.ConfigSettings["filtercharsettings"].Value	== "1")
 			{
 				int profid = skillEmulator.Character.Profession;
-				ListItem findListItem = new ListItem(skillEmulator.Professions[profid].Name, skillEmulator.Professions[profid].ID);
-				GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(findListItem.Name, 0);
+				GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(skillEmulator.Professions[profid].Name, 0);
 			}
 
 
