@@ -41,14 +41,14 @@ namespace Tormeria.EmuTools.CustomBuffs
 			foreach(string p in professions)
 			{
 				TreeNode prof = new TreeNode(p);
-				IIndexItems items = (IIndexItems)_NanoData.IndexItems;
+				IIndexItems items = _NanoData.IndexItems;
 				items.Profesion = p;
 				items.Load("All");
 				IIndexItemSlot slot = items.Slots["All"];
-				IIndexItemGroup group = (IIndexItemGroup)slot[0];
+				IIndexItemGroup group = slot[0];
 				for(int nNano = 0; nNano < group.Count; nNano ++)
 				{
-					IIndexItem nano = (IIndexItem)group[nNano];
+					IIndexItem nano = group[nNano];
 					if (!NanoIDs.ContainsKey(nano.Name))
 						NanoIDs.Add(nano.Name, nano.MinQL.ToString());
 					prof.Nodes.Add(new TreeNode(nano.Name));
@@ -163,7 +163,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 		}
 		private IRequirements CalcRequirements()
 		{
-			Requirements = (IRequirements)_NanoItem.ToUse;
+			Requirements = _NanoItem.ToUse;
 			return Requirements;
 		}
 
@@ -181,14 +181,14 @@ namespace Tormeria.EmuTools.CustomBuffs
 
 		internal AOBuff CreateAOBuff()
 		{
-			return new AOBuff(Effects, Requirements, ((NanoData)_NanoItem).Name, _NanoItem.AOID, Target);
+			return new AOBuff(Effects, Requirements, _NanoItem.Name, _NanoItem.AOID, Target);
 		}
 
 		internal AOBuff CreateAOBuff(NanoData nano, int target)
 		{
-			_Target = target==1?true:false;
+			_Target = target==1;
 			_NanoItem = nano;
-			return new AOBuff(CalcEffects(), CalcRequirements(), ((NanoData)nano).Name, nano.AOID, Target);
+			return new AOBuff(CalcEffects(), CalcRequirements(), nano.Name, nano.AOID, Target);
 		}
 
 		private void chkNCU_CheckStateChanged(object sender, EventArgs e)

@@ -88,18 +88,18 @@ namespace Tormeria.EmuTools.CustomBuffs
 
         public bool SelfAndTeam()
         {
-            bool hasTeam = false, hasSelf = false;
+            bool hasSelf = false, hasTeam = false;
             foreach (OnUse oUse in _NanoData.OnUse.Values)
             {
                 if (oUse.Type == OnUse.eOnUseTypes.SelfModify  ||
                     oUse.Type == OnUse.eOnUseTypes.SelfCastNano)
                 {
-                    hasTeam = true;
+                    hasSelf = true;
                 }
 
                 if (oUse.Type == OnUse.eOnUseTypes.TeamNanoNotSelf)
                 {
-                    hasSelf = true;
+                    hasTeam = true;
                 }
             }
 
