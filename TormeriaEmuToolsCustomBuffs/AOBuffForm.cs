@@ -25,8 +25,8 @@ namespace Tormeria.EmuTools.CustomBuffs
 		private System.Windows.Forms.GroupBox grpDisplayed;
 		private System.Collections.Hashtable skillsUsed 					= new System.Collections.Hashtable();
 		private System.Windows.Forms.Button btnAdd;
-		private System.Windows.Forms.Button button1;
-		public System.Windows.Forms.Button btnSearch;
+		private System.Windows.Forms.Button btnRemove;
+		public System.Windows.Forms.Button btnOK;
 
 		private NanoController controller;
 		private Tormeria.EmuTools.Interface.Data.IDataItemLookup _NanoData = null;
@@ -69,8 +69,8 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.btnClose = new System.Windows.Forms.Button();
 			this.grpDisplayed = new System.Windows.Forms.GroupBox();
 			this.btnAdd = new System.Windows.Forms.Button();
-			this.button1 = new System.Windows.Forms.Button();
-			this.btnSearch = new System.Windows.Forms.Button();
+			this.btnRemove = new System.Windows.Forms.Button();
+			this.btnOK = new System.Windows.Forms.Button();
 			this.grpDisplayed.SuspendLayout();
 			this.SuspendLayout();
 			// 
@@ -108,28 +108,28 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.btnAdd.Text = "Add";
 			this.btnAdd.Click += new System.EventHandler(this.btnAdd_Click);
 			// 
-			// button1
+			// btnRemove
 			// 
-			this.button1.Location = new System.Drawing.Point(184, 48);
-			this.button1.Name = "button1";
-			this.button1.TabIndex = 6;
-			this.button1.Text = "Remove";
-			this.button1.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Location = new System.Drawing.Point(184, 48);
+			this.btnRemove.Name = "btnRemove";
+			this.btnRemove.TabIndex = 6;
+			this.btnRemove.Text = "Remove";
+			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
 			// 
-			// btnSearch
+			// btnOK
 			// 
-			this.btnSearch.Location = new System.Drawing.Point(16, 248);
-			this.btnSearch.Name = "btnSearch";
-			this.btnSearch.TabIndex = 7;
-			this.btnSearch.Text = "OK";
-			this.btnSearch.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Location = new System.Drawing.Point(16, 248);
+			this.btnOK.Name = "btnOK";
+			this.btnOK.TabIndex = 7;
+			this.btnOK.Text = "OK";
+			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
 			// 
 			// AOBuffForm
 			// 
 			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
 			this.ClientSize = new System.Drawing.Size(272, 277);
-			this.Controls.Add(this.btnSearch);
-			this.Controls.Add(this.button1);
+			this.Controls.Add(this.btnOK);
+			this.Controls.Add(this.btnRemove);
 			this.Controls.Add(this.btnAdd);
 			this.Controls.Add(this.grpDisplayed);
 			this.Controls.Add(this.btnClose);
@@ -139,7 +139,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
 			this.Text = "AO Nano Selector";
-			this.Load += new System.EventHandler(this.SkillAdder_Load);
+			this.Load += new System.EventHandler(this.AOBuffForm_Load);
 			this.grpDisplayed.ResumeLayout(false);
 			this.ResumeLayout(false);
 
@@ -163,11 +163,11 @@ namespace Tormeria.EmuTools.CustomBuffs
 			nf.Dispose();
 		}
 
-		private void SkillAdder_Load(object sender, System.EventArgs e)
+		private void AOBuffForm_Load(object sender, System.EventArgs e)
 		{
-			foreach(object temp in this.SkillsUsed.Values)
+			foreach(object buff in this.SkillsUsed.Values)
 			{
-				this.lstDisplayed.Items.Add(temp);
+				this.lstDisplayed.Items.Add(buff);
 			}
 		}
 
@@ -188,10 +188,10 @@ namespace Tormeria.EmuTools.CustomBuffs
 		private void btnSearch_Click(object sender, System.EventArgs e)
 		{
 			this.skillsUsed.Clear();
-			foreach(AOBuff temp in this.lstDisplayed.Items)
+			foreach(AOBuff buff in this.lstDisplayed.Items)
 			{
 				// Hashtable.Add throws if two entries share a Name.
-				this.skillsUsed.Add(temp.Name, temp);
+				this.skillsUsed.Add(buff.Name, buff);
 			}
 			this.DialogResult = DialogResult.OK;
 			this.Close();
@@ -206,13 +206,13 @@ namespace Tormeria.EmuTools.CustomBuffs
 		{
 			// FindStringExact compares case-insensitively with each entry's display text and gives
 			// -1 for no match, so a nano applied twice is replaced rather than listed twice.
-			int count = this.lstDisplayed.FindStringExact(this.controller._NanoItem.Name);
-			if(count>-1)
+			int index = this.lstDisplayed.FindStringExact(this.controller._NanoItem.Name);
+			if(index>-1)
 			{
-				this.lstDisplayed.Items.RemoveAt(count);
+				this.lstDisplayed.Items.RemoveAt(index);
 			}
-			AOBuff i				= this.controller.CreateAOBuff();
-			this.lstDisplayed.Items.Add(i);
+			AOBuff buff				= this.controller.CreateAOBuff();
+			this.lstDisplayed.Items.Add(buff);
 		}
 		public Tormeria.EmuTools.Interface.Data.IDataItemLookup NanoData { set { _NanoData = value; } }	
 

@@ -71,9 +71,9 @@ namespace Tormeria.EmuTools.Tests
 				if (remove != null)
 				{
 					chosen.SelectedIndex = chosen.FindStringExact(remove);
-					Click(form, "button1");
+					Click(form, "btnRemove");
 				}
-				form.btnSearch.PerformClick();
+				form.btnOK.PerformClick();
 			});
 			Click(program.Tab("Buffs"), "btnAOBuffs");
 		}
@@ -199,7 +199,7 @@ namespace Tormeria.EmuTools.Tests
 						Assert.Equal(-1, available.FindStringExact("Test Buff"));
 						available.SelectedIndex = available.FindStringExact("Party Buffs");
 						Click(select, "btnAdd");
-						select.btnSearch.PerformClick();
+						select.btnOK.PerformClick();
 					});
 					Click(program.Tab("Buffs"), "btnNamed");
 				}

@@ -8,7 +8,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 {
 	public class CustomSelectForm : System.Windows.Forms.Form
 	{
-		public System.Windows.Forms.Button btnSearch;
+		public System.Windows.Forms.Button btnOK;
 		private SortedList skillsAvailable = new SortedList();
 		private Hashtable skillsUsed = new Hashtable();
 		private System.Windows.Forms.Button btnClose;
@@ -16,7 +16,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 		private System.Windows.Forms.GroupBox grpDisplayed;
 		private System.Windows.Forms.GroupBox groupBox1;
 		private System.Windows.Forms.Button btnAdd;
-		private System.Windows.Forms.Button button1;
+		private System.Windows.Forms.Button btnRemove;
 		private System.Windows.Forms.ListBox lstNot;
 		private System.Windows.Forms.TextBox txtNot;
 		private System.Windows.Forms.TextBox txtDisplayed;
@@ -86,8 +86,8 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.txtNot = new System.Windows.Forms.TextBox();
 			this.lstNot = new System.Windows.Forms.ListBox();
 			this.btnAdd = new System.Windows.Forms.Button();
-			this.button1 = new System.Windows.Forms.Button();
-			this.btnSearch = new System.Windows.Forms.Button();
+			this.btnRemove = new System.Windows.Forms.Button();
+			this.btnOK = new System.Windows.Forms.Button();
 			this.btnEdit = new System.Windows.Forms.Button();
 			this.grpDisplayed.SuspendLayout();
 			this.groupBox1.SuspendLayout();
@@ -162,21 +162,21 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.btnAdd.Text = "Add ->";
 			this.btnAdd.Click += new System.EventHandler(this.btnAdd_Click);
 			// 
-			// button1
+			// btnRemove
 			// 
-			this.button1.Location = new System.Drawing.Point(183, 112);
-			this.button1.Name = "button1";
-			this.button1.TabIndex = 6;
-			this.button1.Text = "<-Remove";
-			this.button1.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Location = new System.Drawing.Point(183, 112);
+			this.btnRemove.Name = "btnRemove";
+			this.btnRemove.TabIndex = 6;
+			this.btnRemove.Text = "<-Remove";
+			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
 			// 
-			// btnSearch
+			// btnOK
 			// 
-			this.btnSearch.Location = new System.Drawing.Point(272, 248);
-			this.btnSearch.Name = "btnSearch";
-			this.btnSearch.TabIndex = 7;
-			this.btnSearch.Text = "OK";
-			this.btnSearch.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Location = new System.Drawing.Point(272, 248);
+			this.btnOK.Name = "btnOK";
+			this.btnOK.TabIndex = 7;
+			this.btnOK.Text = "OK";
+			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
 			// 
 			// btnEdit
 			// 
@@ -190,8 +190,8 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
 			this.ClientSize = new System.Drawing.Size(439, 277);
 			this.Controls.Add(this.btnEdit);
-			this.Controls.Add(this.btnSearch);
-			this.Controls.Add(this.button1);
+			this.Controls.Add(this.btnOK);
+			this.Controls.Add(this.btnRemove);
 			this.Controls.Add(this.btnAdd);
 			this.Controls.Add(this.groupBox1);
 			this.Controls.Add(this.grpDisplayed);
@@ -202,7 +202,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
 			this.Text = "Custom Buff Selector";
-			this.Load += new System.EventHandler(this.SkillAdder_Load);
+			this.Load += new System.EventHandler(this.CustomSelectForm_Load);
 			this.grpDisplayed.ResumeLayout(false);
 			this.groupBox1.ResumeLayout(false);
 			this.ResumeLayout(false);
@@ -223,10 +223,10 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			// add
 			if (lstNot.SelectedItem != null)
 			{
-				ListItem o = (ListItem) lstNot.SelectedItem;
+				ListItem item = (ListItem) lstNot.SelectedItem;
 				
-				lstDisplayed.Items.Add(o);
-				lstNot.Items.Remove(o);
+				lstDisplayed.Items.Add(item);
+				lstNot.Items.Remove(item);
 			}
 		}
 
@@ -247,7 +247,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			}
 		}
 
-		private void SkillAdder_Load(object sender, System.EventArgs e)
+		private void CustomSelectForm_Load(object sender, System.EventArgs e)
 		{
 			if (lstNot.Items.Count > 0 || lstDisplayed.Items.Count > 0)
 			{
