@@ -13,7 +13,7 @@ namespace Tormeria.EmuTools.CustomBuffs
     {
         SortedList Controls;
         Panel Container;
-        bool SeperateSkills = false;
+        bool SeparateSkills = false;
         //events to other objects
         public event InfoEventHandler Info;
         public event EventHandler OnSelectedItem;
@@ -25,7 +25,7 @@ namespace Tormeria.EmuTools.CustomBuffs
             Controls.Add("a", AOSkills);
             Controls.Add("b", CustomSkills);
             Controls.Add("c", IndividualSkills);
-            SeperateSkills = true;
+            SeparateSkills = true;
             Container = container;
         }
 
@@ -37,7 +37,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         #endregion
         public void Render()
         {
-            if (SeperateSkills) RenderSeperate();
+            if (SeparateSkills) RenderSeparate();
             else RenderAll();
         }
         /// <summary>
@@ -45,7 +45,7 @@ namespace Tormeria.EmuTools.CustomBuffs
         /// Only lays out controls horizontally
         /// Little more complicated than using flowcontrols (but far more awesome because it can handle mass amounts of controls)
         /// </summary>
-        private void RenderSeperate()
+        private void RenderSeparate()
         {
             Container.Controls.Clear();
 
@@ -66,9 +66,9 @@ namespace Tormeria.EmuTools.CustomBuffs
             //go trough all controls
             foreach (DictionaryEntry de in this.Controls)
             {
-                SortedList l2c = (SortedList)de.Value; //get the sublist of controls
+                SortedList buffs = (SortedList)de.Value; //get the sublist of controls
 
-                if (l2c.Count > 0) //if this list actually contains any controls
+                if (buffs.Count > 0) //if this list actually contains any controls
                 {
                     //we add a separator title to the list
                     l = new Label();
@@ -99,17 +99,17 @@ namespace Tormeria.EmuTools.CustomBuffs
                 }
 
                 //render the individual skills
-                foreach (ICustomBuff i in l2c.Values)
+                foreach (ICustomBuff buff in buffs.Values)
                 {
-                    i.Info -= new InfoEventHandler(buff_Info);
-                    i.OnDataChanged -= new EventHandler(buff_OnDataChanged);
-                    i.GotFocus -= new EventHandler(control_GotFocus);
+                    buff.Info -= new InfoEventHandler(buff_Info);
+                    buff.OnDataChanged -= new EventHandler(buff_OnDataChanged);
+                    buff.GotFocus -= new EventHandler(control_GotFocus);
 
-                    i.Info += new InfoEventHandler(buff_Info);
-                    i.OnDataChanged += new EventHandler(buff_OnDataChanged);
-                    i.GotFocus += new EventHandler(control_GotFocus);
+                    buff.Info += new InfoEventHandler(buff_Info);
+                    buff.OnDataChanged += new EventHandler(buff_OnDataChanged);
+                    buff.GotFocus += new EventHandler(control_GotFocus);
 
-                    c = i.GetControl();
+                    c = buff.GetControl();
                     c.Width = Width;
                     if (c is ItemSelectEx) ((ItemSelectEx)c).LabelWidth = LabelWidth;
                     c.Height = Height;

@@ -123,13 +123,13 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
         /// <param name="e">unused</param>
         void btnEdit_Click(object sender, EventArgs e)
         {
-            NamedBuffForm add = new NamedBuffForm();
-            add.Buffs = this.AllBuffs;
-            add.OnAddBuff += new EventHandler(form_OnAddBuff);
-            add.OnSaveBuff += new EventHandler(form_OnSaveBuff);
-            add.OnDeleteBuff += new EventHandler(form_OnDeleteBuff);
-            add.ShowDialog(form);
-            add.Dispose();
+            NamedBuffForm editForm = new NamedBuffForm();
+            editForm.Buffs = this.AllBuffs;
+            editForm.OnAddBuff += new EventHandler(form_OnAddBuff);
+            editForm.OnSaveBuff += new EventHandler(form_OnSaveBuff);
+            editForm.OnDeleteBuff += new EventHandler(form_OnDeleteBuff);
+            editForm.ShowDialog(form);
+            editForm.Dispose();
         }
         //add a buff for editing, saving and loading
         void form_OnAddBuff(object sender, EventArgs e)
