@@ -32,9 +32,9 @@ namespace Tormeria.EmuTools
 		private System.Collections.Hashtable skillsUsed 					= new System.Collections.Hashtable();
 		private System.Windows.Forms.GroupBox groupBox1;
 		private System.Windows.Forms.Button btnAdd;
-		private System.Windows.Forms.Button button1;
+		private System.Windows.Forms.Button btnRemove;
 		private System.Windows.Forms.ListBox lstNot;
-		public System.Windows.Forms.Button btnSearch;
+		public System.Windows.Forms.Button btnOK;
 		private System.Windows.Forms.TextBox txtNot;
 		private System.Windows.Forms.TextBox txtDisplayed;
 
@@ -82,8 +82,8 @@ namespace Tormeria.EmuTools
 			this.txtNot = new System.Windows.Forms.TextBox();
 			this.lstNot = new System.Windows.Forms.ListBox();
 			this.btnAdd = new System.Windows.Forms.Button();
-			this.button1 = new System.Windows.Forms.Button();
-			this.btnSearch = new System.Windows.Forms.Button();
+			this.btnRemove = new System.Windows.Forms.Button();
+			this.btnOK = new System.Windows.Forms.Button();
 			this.grpDisplayed.SuspendLayout();
 			this.groupBox1.SuspendLayout();
 			this.SuspendLayout();
@@ -160,28 +160,28 @@ namespace Tormeria.EmuTools
 			this.btnAdd.Text = "Add ->";
 			this.btnAdd.Click += new System.EventHandler(this.btnAdd_Click);
 			// 
-			// button1
+			// btnRemove
 			// 
-			this.button1.Location = new System.Drawing.Point(183, 112);
-			this.button1.Name = "button1";
-			this.button1.TabIndex = 6;
-			this.button1.Text = "<-Remove";
-			this.button1.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Location = new System.Drawing.Point(183, 112);
+			this.btnRemove.Name = "btnRemove";
+			this.btnRemove.TabIndex = 6;
+			this.btnRemove.Text = "<-Remove";
+			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
 			// 
-			// btnSearch
+			// btnOK
 			// 
-			this.btnSearch.Location = new System.Drawing.Point(272, 248);
-			this.btnSearch.Name = "btnSearch";
-			this.btnSearch.TabIndex = 7;
-			this.btnSearch.Text = "OK";
-			this.btnSearch.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Location = new System.Drawing.Point(272, 248);
+			this.btnOK.Name = "btnOK";
+			this.btnOK.TabIndex = 7;
+			this.btnOK.Text = "OK";
+			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
 			// 
 			// SkillAdder
 			// 
 			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
 			this.ClientSize = new System.Drawing.Size(439, 277);
-			this.Controls.Add(this.btnSearch);
-			this.Controls.Add(this.button1);
+			this.Controls.Add(this.btnOK);
+			this.Controls.Add(this.btnRemove);
 			this.Controls.Add(this.btnAdd);
 			this.Controls.Add(this.groupBox1);
 			this.Controls.Add(this.grpDisplayed);
@@ -211,9 +211,9 @@ namespace Tormeria.EmuTools
 		{
 			if(this.lstNot.SelectedItem!=null)
 			{
-				ListItem temp = (ListItem)this.lstNot.SelectedItem;
-				this.lstDisplayed.Items.Add(temp);
-				this.lstNot.Items.Remove(temp);
+				ListItem item = (ListItem)this.lstNot.SelectedItem;
+				this.lstDisplayed.Items.Add(item);
+				this.lstNot.Items.Remove(item);
 			}
 		}
 
@@ -227,17 +227,17 @@ namespace Tormeria.EmuTools
 			// Returns early when either list already has items, so showing the same form instance
 			// again keeps the earlier moves and does not add every item twice.
 			if(this.lstNot.Items.Count>0||this.lstDisplayed.Items.Count>0) return;
-			foreach(ListItem temp in this.SkillsAvailable.Values)
+			foreach(ListItem item in this.SkillsAvailable.Values)
 			{
 				// An available item is left out when its Name is a key of SkillsUsed.
-				if(!this.SkillsUsed.ContainsKey(temp.Name))
+				if(!this.SkillsUsed.ContainsKey(item.Name))
 				{
-					this.lstNot.Items.Add(temp);
+					this.lstNot.Items.Add(item);
 				}
 			}
-			foreach(ListItem temp in this.SkillsUsed.Values)
+			foreach(ListItem item in this.SkillsUsed.Values)
 			{
-				this.lstDisplayed.Items.Add(temp);
+				this.lstDisplayed.Items.Add(item);
 			}
 		}
 
@@ -272,11 +272,11 @@ namespace Tormeria.EmuTools
 		private void btnSearch_Click(object sender, System.EventArgs e)
 		{
 			this.skillsUsed.Clear();
-			foreach(ListItem temp in this.lstDisplayed.Items)
+			foreach(ListItem item in this.lstDisplayed.Items)
 			{
 				// Keys are each item's Value; two items with an equal Value make Hashtable.Add
 				// throw.
-				this.skillsUsed.Add(temp.Value, temp);
+				this.skillsUsed.Add(item.Value, item);
 			}
 			this.DialogResult = DialogResult.OK;
 			this.Close();

@@ -52,7 +52,7 @@ namespace Tormeria.EmuTools.Tests
 					available.SelectedIndex = available.FindStringExact(skill);
 					Click(adder, "btnAdd");
 				}
-				adder.btnSearch.PerformClick();
+				adder.btnOK.PerformClick();
 			});
 		}
 

@@ -140,7 +140,7 @@ namespace Tormeria.EmuTools.Tests
 					available.SelectedIndex = available.FindStringExact(skill);
 					((Button)dialog.Controls.Find("btnAdd", true)[0]).PerformClick();
 				}
-				dialog.btnSearch.PerformClick();
+				dialog.btnOK.PerformClick();
 			});
 			program.Find<Button>("btnMySkills").PerformClick();
 		}
@@ -163,8 +163,8 @@ namespace Tormeria.EmuTools.Tests
 					selected[1] = Typed(dialog, "txtNot", "lstNot", "Ps");
 					((Button)dialog.Controls.Find("btnAdd", true)[0]).PerformClick();
 					selected[2] = Typed(dialog, "txtDisplayed", "lstDisplayed", "Ps");
-					((Button)dialog.Controls.Find("button1", true)[0]).PerformClick();
-					dialog.btnSearch.PerformClick();
+					((Button)dialog.Controls.Find("btnRemove", true)[0]).PerformClick();
+					dialog.btnOK.PerformClick();
 				});
 				program.Find<Button>("btnMySkills").PerformClick();
 				Assert.Equal(new string[] { "Brawl", "PsychologicalModification", "PsychologicalModification" }, selected);
