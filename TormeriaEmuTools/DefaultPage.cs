@@ -104,34 +104,34 @@ namespace Tormeria.EmuTools
 		{
 			get
 			{
-				System.Windows.Forms.MainMenu men = new MainMenu();
+				System.Windows.Forms.MainMenu menu = new MainMenu();
 
-				System.Windows.Forms.MenuItem tm = new MenuItem("Show All Stats Form");
-				tm.Click += new EventHandler(itemShowStats_Click);
-				men.MenuItems.Add(tm);
-				tm = new MenuItem("-");
-				men.MenuItems.Add(tm);
+				System.Windows.Forms.MenuItem item = new MenuItem("Show All Stats Form");
+				item.Click += new EventHandler(itemShowStats_Click);
+				menu.MenuItems.Add(item);
+				item = new MenuItem("-");
+				menu.MenuItems.Add(item);
 				
-				tm = new MenuItem("Max Abilities");
-				tm.Click += new EventHandler(itemMaxAbities_Click);
-				men.MenuItems.Add(tm);
+				item = new MenuItem("Max Abilities");
+				item.Click += new EventHandler(itemMaxAbilities_Click);
+				menu.MenuItems.Add(item);
 
-				tm = new MenuItem("Min Abilities");
-				tm.Click += new EventHandler(itemMinAbilities_Click);
-				men.MenuItems.Add(tm);
+				item = new MenuItem("Min Abilities");
+				item.Click += new EventHandler(itemMinAbilities_Click);
+				menu.MenuItems.Add(item);
 				
-				tm = new MenuItem("-");
-				men.MenuItems.Add(tm);
+				item = new MenuItem("-");
+				menu.MenuItems.Add(item);
 				
-				tm = new MenuItem("Max MySkills");
-				tm.Click += new EventHandler(itemMaxMySkills_Click);
-				men.MenuItems.Add(tm);
+				item = new MenuItem("Max MySkills");
+				item.Click += new EventHandler(itemMaxMySkills_Click);
+				menu.MenuItems.Add(item);
 
-				tm = new MenuItem("Min MySkills");
-				tm.Click += new EventHandler(itemMinMySkills_Click);
-				men.MenuItems.Add(tm);
+				item = new MenuItem("Min MySkills");
+				item.Click += new EventHandler(itemMinMySkills_Click);
+				menu.MenuItems.Add(item);
 
-				return men;
+				return menu;
 			}
 		}
 
@@ -532,8 +532,8 @@ namespace Tormeria.EmuTools
 			GetDisplay().lblNano.Focus();
 
 			Tormeria.EmuTools.Skills.Character.Character					character	= (Tormeria.EmuTools.Skills.Character.Character)skillEmulator.Character;
-			Tormeria.EmuTools.Interface.Skills.Character.ICharacterSkill	skillHP = character.Skills[Lookup.AttributeNum("MaxNanoEnergy")];
-			RaiseInfoEvent(SkillStringParser.ParseSkill((Tormeria.EmuTools.Skills.Character.NpCalculator)skillHP));			
+			Tormeria.EmuTools.Interface.Skills.Character.ICharacterSkill	skillNP = character.Skills[Lookup.AttributeNum("MaxNanoEnergy")];
+			RaiseInfoEvent(SkillStringParser.ParseSkill((Tormeria.EmuTools.Skills.Character.NpCalculator)skillNP));			
 		}
 
 		private void lblNano_MouseLeave(object sender, EventArgs e)
@@ -597,7 +597,7 @@ namespace Tormeria.EmuTools
 		}
 
 
-		private void itemMaxAbities_Click(object sender, EventArgs e)
+		private void itemMaxAbilities_Click(object sender, EventArgs e)
 		{
 			Tormeria.EmuTools.Skills.Character.Character character = (Tormeria.EmuTools.Skills.Character.Character)this.SkillEmulator.Character;
 
@@ -620,9 +620,9 @@ namespace Tormeria.EmuTools
 			}
 
 			character.RefreshSkills();
-			((Tormeria.EmuTools.Skills.Character.Character)skillEmulator.Character).RecalcAllIP();	
+			character.RecalcAllIP();	
 
-			int IPNew = ((Tormeria.EmuTools.Skills.Character.Character)skillEmulator.Character).TotalIP - IPOld;
+			int IPNew = character.TotalIP - IPOld;
 
 			ShowEffects();
 		}

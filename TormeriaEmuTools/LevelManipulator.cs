@@ -49,12 +49,12 @@ namespace Tormeria.EmuTools
             {
                 try
                 {
-                    int t = int.Parse(value.ToString());
-                    if (t >= Min &&
-                        t <= Max &&
-                        level != t)
+                    int newLevel = int.Parse(value.ToString());
+                    if (newLevel >= Min &&
+                        newLevel <= Max &&
+                        level != newLevel)
                     {
-                        level = t;
+                        level = newLevel;
                         OnChange();
                     }
                 }

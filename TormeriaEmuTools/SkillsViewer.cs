@@ -185,9 +185,9 @@ namespace Tormeria.EmuTools
 		{
 			SkillAdder sa = new SkillAdder();
 
-			foreach (int catI in ((Tormeria.EmuTools.Skills.Item.SkillItemCollection)Skills).GetIds() ) {
-				if (((Tormeria.EmuTools.Skills.Item.SkillItem)Skills[catI]).Show) {
-					ListItem li = new ListItem( GlobalSettings.Lookup.AttributeName(catI), catI);
+			foreach (int skillId in ((Tormeria.EmuTools.Skills.Item.SkillItemCollection)Skills).GetIds() ) {
+				if (((Tormeria.EmuTools.Skills.Item.SkillItem)Skills[skillId]).Show) {
+					ListItem li = new ListItem( GlobalSettings.Lookup.AttributeName(skillId), skillId);
 					sa.SkillsAvailable.Add( li.Name, li);
 				}
 			}
