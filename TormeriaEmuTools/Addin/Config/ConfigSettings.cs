@@ -66,11 +66,11 @@ namespace Tormeria.EmuTools.Addin.Config
 
         public void Save()
         {
-            string scrName = System.IO.Path.Combine(WorkingDirectory, CONFIG_FILE);
+            string fileName = System.IO.Path.Combine(WorkingDirectory, CONFIG_FILE);
             string bakName = System.IO.Path.Combine(WorkingDirectory, CONFIG_FILE_BAK);
-            System.IO.File.Copy(scrName, bakName, true);
+            System.IO.File.Copy(fileName, bakName, true);
 
-            XmlTextWriter xtw = new XmlTextWriter(scrName, System.Text.Encoding.UTF8);
+            XmlTextWriter xtw = new XmlTextWriter(fileName, System.Text.Encoding.UTF8);
             // Opens the document
             xtw.Formatting =  Formatting.Indented;
             xtw.WriteStartDocument(true);

@@ -38,8 +38,7 @@ namespace Tormeria.EmuTools.Skills.Character
         }
         public IDataManipulator DataManipulator()
         {
-            Manipulator m = new Manipulator(this);
-            return m;
+            return new Manipulator(this);
         }
 
         #region "Sub Classes"
@@ -60,10 +59,10 @@ namespace Tormeria.EmuTools.Skills.Character
             }
             public void Down()
             {
-                int oldValue = Calc.GetBaseValue() - 1;
-                if (oldValue >= 0 && Calc.ValidValue(oldValue))
+                int newValue = Calc.GetBaseValue() - 1;
+                if (newValue >= 0 && Calc.ValidValue(newValue))
                 {
-                    Calc.SetValue(oldValue);
+                    Calc.SetValue(newValue);
                     Calc.CalcIPCost();
                 }
             }
@@ -94,7 +93,7 @@ namespace Tormeria.EmuTools.Skills.Character
             {
                 get
                 {
-                    return (object)Calc.Value;
+                    return Calc.Value;
                 }
                 set
                 {

@@ -46,8 +46,7 @@ namespace Tormeria.EmuTools.Skills.Character
         }
         public IDataManipulator DataManipulator()
         {
-            Manipulator m = new Manipulator(this);
-            return m;
+            return new Manipulator(this);
         }
         #region "Sub Classes"
         private class Manipulator : IDataManipulator
@@ -90,10 +89,10 @@ namespace Tormeria.EmuTools.Skills.Character
             }
             public void Down()
             {
-                int oldValue = Calc.GetBaseValue() - 1;
-                if (oldValue >= 0 && Calc.ValidValue(oldValue))
+                int newValue = Calc.GetBaseValue() - 1;
+                if (newValue >= 0 && Calc.ValidValue(newValue))
                 {
-                    Calc.SetValue(oldValue);
+                    Calc.SetValue(newValue);
                     Calc.CalcIPCost();
                 }
             }
@@ -101,7 +100,7 @@ namespace Tormeria.EmuTools.Skills.Character
             {
                 get
                 {
-                    return (object)Calc.Value;
+                    return Calc.Value;
                 }
                 set
                 {

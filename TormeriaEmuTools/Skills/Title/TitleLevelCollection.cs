@@ -98,7 +98,7 @@ namespace Tormeria.EmuTools.Skills.Title
 
 			foreach (TitleLevelClass tlc in TitleLevels.Values ) {
 				if ( characterLevel >= tlc.StartLevel )
-					tl = (TitleLevelClass)tlc;
+					tl = tlc;
 			}
 
 			return tl;
@@ -110,7 +110,7 @@ namespace Tormeria.EmuTools.Skills.Title
 
 			foreach (TitleLevelClass tlc in TitleLevels.Values ) {
 				if ( characterLevel >= tlc.SkillCapFromLevel )
-					tl = (TitleLevelClass)tlc;
+					tl = tlc;
 			}
 
 			return tl;
