@@ -330,7 +330,7 @@ namespace Tormeria.EmuTools.Equipment
             }
             
             string slot, name, ql;
-            ArmorItem ArmorItem;
+            ArmorItem armorItem;
 
             foreach (XmlNode element in doc.DocumentElement.ChildNodes)
             {
@@ -340,25 +340,25 @@ namespace Tormeria.EmuTools.Equipment
                 // Slot names not present in ArmorSlotItems are ignored.
                 if (ArmorSlotItems.ContainsKey(slot))
                 {
-                    ArmorItem = (ArmorItem)ArmorSlotItems[slot];
+                    armorItem = (ArmorItem)ArmorSlotItems[slot];
                     // An empty name is how SaveData marks an unused slot, so it clears the
                     // control.
                     if (name == string.Empty)
                     {
-                        ArmorItem.Clear();
+                        armorItem.Clear();
                     }
                     else
                     {
                         if (slot == "LeftWeapon" || slot == "RightWeapon")
                         {
                             // Because lookup for weapon pages is done by a specific DataItemLookup
-                            ArmorItem.Lookup(name);
+                            armorItem.Lookup(name);
                         }
                         else
                         {
-                            ArmorItem.Find(name);
+                            armorItem.Find(name);
                         }
-                        ArmorItem.SetQL(int.Parse(ql));
+                        armorItem.SetQL(int.Parse(ql));
                     }
                 }
             }
@@ -410,37 +410,37 @@ namespace Tormeria.EmuTools.Equipment
             lookup.AlternateIndexItems.Profesion = item.Name;
             for (int i = 0; i < slots.Length; i++)
             {
-                ArmorItem ArmorItem = GetDisplay().ArmorItems[i];
+                ArmorItem armorItem = GetDisplay().ArmorItems[i];
 
                 IDataItem selectedItem = null;
                 IItemQL selectedQL = null;
-                if (ArmorItem.SelectedItem != null && ArmorItem.SelectedQL != null)
+                if (armorItem.SelectedItem != null && armorItem.SelectedQL != null)
                 {
-                    selectedItem = ArmorItem.SelectedItem;
-                    selectedQL = ArmorItem.SelectedQL;
+                    selectedItem = armorItem.SelectedItem;
+                    selectedQL = armorItem.SelectedQL;
                 }
 
                 if (slots[i] == "RightWeapon" || slots[i] == "LeftWeapon")
                 {
                     // Weapon slots get a fixed IndexItemSlot once, unaffected by the profession
                     // filter.
-                    if (ArmorItem.ItemSlot == null) ArmorItem.ItemSlot = new IndexItemSlot(slots[i]);
+                    if (armorItem.ItemSlot == null) armorItem.ItemSlot = new IndexItemSlot(slots[i]);
                 }
                 else
                 {
                     // Other slots take their slot list from the profession-filtered alternate
                     // index each time.
-                    ArmorItem.ItemSlot = lookup.AlternateIndexItems.Slots[slots[i]];
+                    armorItem.ItemSlot = lookup.AlternateIndexItems.Slots[slots[i]];
                 }
                 // Fills the name table on the first run; later runs find the keys already present.
-                if (!ArmorSlotItems.ContainsKey(ArmorItem.Slot))
+                if (!ArmorSlotItems.ContainsKey(armorItem.Slot))
                 {
-                    ArmorSlotItems.Add(ArmorItem.Slot, ArmorItem);
+                    ArmorSlotItems.Add(armorItem.Slot, armorItem);
                 }
                 if (selectedItem != null && selectedQL != null)
                 {
-                    ArmorItem.Find(selectedItem.Name);
-                    ArmorItem.SetQL(selectedQL.QL);
+                    armorItem.Find(selectedItem.Name);
+                    armorItem.SetQL(selectedQL.QL);
                 }
             }
         }
@@ -544,10 +544,9 @@ namespace Tormeria.EmuTools.Equipment
             if (skillEmulator.ConfigSettings["filtercharsettings"].Value == "1")
             {
                 int profession = skillEmulator.Character.Profession;
-                ListItem item = new ListItem(skillEmulator.Professions[profession].Name, skillEmulator.Professions[profession].ID);
                 // FindStringExact returns -1 when no entry has that name, and the profession
                 // handler then returns without changes.
-                GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(item.Name, 0);
+                GetDisplay().cbProfession.SelectedIndex = GetDisplay().cbProfession.FindStringExact(skillEmulator.Professions[profession].Name, 0);
             }
         }
 
