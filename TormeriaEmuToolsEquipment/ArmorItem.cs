@@ -107,12 +107,12 @@ namespace Tormeria.EmuTools.Equipment
 		{
 			InitializeComponent ();
 
-			cbItems.MouseLeave += new EventHandler (btnReqs_MouseLeave);
-			cbItems.MouseMove += new MouseEventHandler (btnReqs_MouseMove);
-			lblSlot.MouseLeave += new EventHandler (btnReqs_MouseLeave);
-			lblSlot.MouseMove += new MouseEventHandler (btnReqs_MouseMove);
-			selQL.MouseLeave += new EventHandler (btnReqs_MouseLeave);
-			selQL.MouseMove += new MouseEventHandler (btnReqs_MouseMove);
+			cbItems.MouseLeave += new EventHandler (control_MouseLeave);
+			cbItems.MouseMove += new MouseEventHandler (control_MouseMove);
+			lblSlot.MouseLeave += new EventHandler (control_MouseLeave);
+			lblSlot.MouseMove += new MouseEventHandler (control_MouseMove);
+			selQL.MouseLeave += new EventHandler (control_MouseLeave);
+			selQL.MouseMove += new MouseEventHandler (control_MouseMove);
 
 			focusManager = new FocusManager (this);
 			focusManager.Add (cbItems);
@@ -186,24 +186,24 @@ namespace Tormeria.EmuTools.Equipment
 			if (ItemSlot == null)
 				return;
 
-			System.Collections.ArrayList l = new System.Collections.ArrayList ();
-			l.Add (new ListItemString ("None selected...", string.Empty));
+			System.Collections.ArrayList items = new System.Collections.ArrayList ();
+			items.Add (new ListItemString ("None selected...", string.Empty));
 			for (int i = 0; i < ItemSlot.Count; i++)
 			{
 				IIndexItemGroup group = ItemSlot [i];
-				if (l.Count > 0)
-					l.Add (new ListItemString ("-----------------------------", string.Empty));
+				if (items.Count > 0)
+					items.Add (new ListItemString ("-----------------------------", string.Empty));
 
-				System.Collections.SortedList temp = new System.Collections.SortedList ();
+				System.Collections.SortedList groupItems = new System.Collections.SortedList ();
 				for (int ii = 0; ii < group.Count; ii++)
 				{
-					temp.Add (group [ii].Name, new ListItemString (group [ii].Name, group [ii].Name));
+					groupItems.Add (group [ii].Name, new ListItemString (group [ii].Name, group [ii].Name));
 				}
-				l.AddRange(temp.Values);
+				items.AddRange(groupItems.Values);
 			}
 
 			cbItems.DataSource = null;
-			cbItems.DataSource = l;
+			cbItems.DataSource = items;
 			lblSlot.Text = ItemSlot.Slot;
 		}
 
@@ -263,12 +263,12 @@ namespace Tormeria.EmuTools.Equipment
 		}
 		#endregion
 
-		private void btnReqs_MouseLeave(object sender, EventArgs e)
+		private void control_MouseLeave(object sender, EventArgs e)
 		{
 			tip.SetToolTip ((Control)sender, string.Empty);
 		}
 
-		private void btnReqs_MouseMove(object sender, MouseEventArgs e)
+		private void control_MouseMove(object sender, MouseEventArgs e)
 		{
 			// check if the current item is 'valid'
 			if (dataItem != null && itemQL != null && itemSlot != null)
