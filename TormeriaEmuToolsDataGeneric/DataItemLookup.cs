@@ -316,9 +316,9 @@ namespace Tormeria.EmuTools.Data.Generic
 		}
 		private XmlTextReader Start()
 		{
-			XmlTextReader tmp = new XmlTextReader(dataFile);
-			tmp.XmlResolver = null;
-			return tmp;
+			XmlTextReader reader = new XmlTextReader(dataFile);
+			reader.XmlResolver = null;
+			return reader;
 			
 		}
 
@@ -333,13 +333,13 @@ namespace Tormeria.EmuTools.Data.Generic
 					reader.ReadAttributeValue();
 					string name = reader.Value;
 					reader.MoveToElement();
-					XmlDocument tmp = new XmlDocument();
-					tmp.LoadXml(reader.ReadOuterXml());
+					XmlDocument doc = new XmlDocument();
+					doc.LoadXml(reader.ReadOuterXml());
 					if(OnParseItem != null)
 					{
 						OnParseItem(this, new EventArgs());
 					}
-					return ParseDataItem(tmp, name);
+					return ParseDataItem(doc, name);
 				}
 			}
 			return null;
@@ -399,7 +399,7 @@ namespace Tormeria.EmuTools.Data.Generic
 				
 				if(dataItemQL.Attributes["l"] != null)
 				{
-					newQL.Link = dataItemQL.Attributes["l"].InnerText == "yes" ? true : false;
+					newQL.Link = dataItemQL.Attributes["l"].InnerText == "yes";
 				}
 				if(dataItemQL.SelectSingleNode("u") != null)
 				{
