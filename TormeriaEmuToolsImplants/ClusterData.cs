@@ -47,11 +47,11 @@ namespace Tormeria.EmuTools.Implants
 		#region private loadImplant
 		private void LoadClusters() {
 			string filename = Path.Combine(dataDirectory, CLUSTER_FILE);
-			XmlTextReader Reader = new XmlTextReader(filename);
-			Reader.XmlResolver = null;
+			XmlTextReader reader = new XmlTextReader(filename);
+			reader.XmlResolver = null;
 
 			XmlDocument doc;
-			while ((doc = NextElement(Reader)) != null) {
+			while ((doc = NextElement(reader)) != null) {
 				string name = doc.DocumentElement.Attributes["name"].InnerText;
 				int targetID = int.Parse(doc.DocumentElement.Attributes["buff"].InnerText);
 
@@ -79,7 +79,7 @@ namespace Tormeria.EmuTools.Implants
 				}
 			}
 
-			Reader.Close();
+			reader.Close();
 		}
 
 		private XmlDocument NextElement(XmlTextReader reader) {

@@ -13,7 +13,7 @@ namespace Tormeria.EmuTools.Implants
 	
 		#region ImplantDB-implementation
 		public void Initialise(string dataDirectory) {
-			this.dataDirectory = Path.Combine(dataDirectory, IMPLANT_FILE);
+			this.dataFile = Path.Combine(dataDirectory, IMPLANT_FILE);
 		}
 
 		public IDataItems FindItems(string name, IEffects effects, IRequirements requirements, string slot) { return null; }
@@ -32,7 +32,7 @@ namespace Tormeria.EmuTools.Implants
 
 		#region FindItem
 		public IDataItem FindItem(string Name) {
-			StreamReader reader = new StreamReader(dataDirectory);
+			StreamReader reader = new StreamReader(dataFile);
 			DataItem dataItem = null;
 			string line;
 
@@ -87,7 +87,7 @@ namespace Tormeria.EmuTools.Implants
 		}
 
 		#region private variables
-		private string dataDirectory = string.Empty;
+		private string dataFile = string.Empty;
 		private DataItems dataItems = new DataItems();
 		private AODB.Utilities.Lookup Lookup = new AODB.Utilities.Lookup();
 		private const string IMPLANT_FILE = "implants.dat";
