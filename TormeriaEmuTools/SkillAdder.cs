@@ -166,7 +166,7 @@ namespace Tormeria.EmuTools
 			this.btnRemove.Name = "btnRemove";
 			this.btnRemove.TabIndex = 6;
 			this.btnRemove.Text = "<-Remove";
-			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Click += new System.EventHandler(this.btnRemove_Click);
 			// 
 			// btnOK
 			// 
@@ -174,7 +174,7 @@ namespace Tormeria.EmuTools
 			this.btnOK.Name = "btnOK";
 			this.btnOK.TabIndex = 7;
 			this.btnOK.Text = "OK";
-			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Click += new System.EventHandler(this.btnOK_Click);
 			// 
 			// SkillAdder
 			// 
@@ -241,7 +241,7 @@ namespace Tormeria.EmuTools
 			}
 		}
 
-		private void button1_Click(object sender, System.EventArgs e)
+		private void btnRemove_Click(object sender, System.EventArgs e)
 		{
 			if(this.lstDisplayed.SelectedItem != null)
 			{
@@ -269,7 +269,7 @@ namespace Tormeria.EmuTools
 			this.Close();
 		}
 
-		private void btnSearch_Click(object sender, System.EventArgs e)
+		private void btnOK_Click(object sender, System.EventArgs e)
 		{
 			this.skillsUsed.Clear();
 			foreach(ListItem item in this.lstDisplayed.Items)

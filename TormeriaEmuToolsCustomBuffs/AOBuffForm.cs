@@ -114,7 +114,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.btnRemove.Name = "btnRemove";
 			this.btnRemove.TabIndex = 6;
 			this.btnRemove.Text = "Remove";
-			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Click += new System.EventHandler(this.btnRemove_Click);
 			// 
 			// btnOK
 			// 
@@ -122,7 +122,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.btnOK.Name = "btnOK";
 			this.btnOK.TabIndex = 7;
 			this.btnOK.Text = "OK";
-			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Click += new System.EventHandler(this.btnOK_Click);
 			// 
 			// AOBuffForm
 			// 
@@ -171,7 +171,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			}
 		}
 
-		private void button1_Click(object sender, System.EventArgs e)
+		private void btnRemove_Click(object sender, System.EventArgs e)
 		{
 			if(this.lstDisplayed.SelectedItem != null)
 			{
@@ -185,7 +185,7 @@ namespace Tormeria.EmuTools.CustomBuffs
 			this.Close();
 		}
 
-		private void btnSearch_Click(object sender, System.EventArgs e)
+		private void btnOK_Click(object sender, System.EventArgs e)
 		{
 			this.skillsUsed.Clear();
 			foreach(AOBuff buff in this.lstDisplayed.Items)

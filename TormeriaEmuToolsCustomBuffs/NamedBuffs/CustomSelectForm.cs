@@ -168,7 +168,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.btnRemove.Name = "btnRemove";
 			this.btnRemove.TabIndex = 6;
 			this.btnRemove.Text = "<-Remove";
-			this.btnRemove.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Click += new System.EventHandler(this.btnRemove_Click);
 			// 
 			// btnOK
 			// 
@@ -176,7 +176,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.btnOK.Name = "btnOK";
 			this.btnOK.TabIndex = 7;
 			this.btnOK.Text = "OK";
-			this.btnOK.Click += new System.EventHandler(this.btnSearch_Click);
+			this.btnOK.Click += new System.EventHandler(this.btnOK_Click);
 			// 
 			// btnEdit
 			// 
@@ -268,7 +268,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			}
 		}
 
-		private void button1_Click(object sender, System.EventArgs e)
+		private void btnRemove_Click(object sender, System.EventArgs e)
 		{
 		// remove
 			if (lstDisplayed.SelectedItem != null)
@@ -284,7 +284,7 @@ namespace Tormeria.EmuTools.CustomBuffs.NamedBuffs
 			this.Close ();
 		}
 
-		private void btnSearch_Click(object sender, System.EventArgs e)
+		private void btnOK_Click(object sender, System.EventArgs e)
 		{
 			skillsUsed.Clear ();
 			foreach (ListItem item in lstDisplayed.Items)
