@@ -118,10 +118,10 @@ namespace Tormeria.EmuTools.Implants
 		}
 		public void LoadData(XmlDocument doc)
 		{
-			string implantVersion = doc.DocumentElement.Attributes["profession"].InnerText;
+			string profession = doc.DocumentElement.Attributes["profession"].InnerText;
 			foreach(ListItem li in GetView().cbProfession.Items)
 			{
-				if(li.Value == int.Parse(implantVersion))
+				if(li.Value == int.Parse(profession))
 				{
 					GetView().cbProfession.SelectedItem = li;
 					break;
@@ -180,7 +180,7 @@ namespace Tormeria.EmuTools.Implants
 			GetView().btnClusterSearch.Click +=new EventHandler(btnClusterSearch_Click);
 			
 			GetView().btnSymbiants.Click +=new EventHandler(btnSymbiants_Click);
-			GetView().btnShppingList.Click +=new EventHandler(btnShppingList_Click);
+			GetView().btnShoppingList.Click +=new EventHandler(btnShoppingList_Click);
 
 			SyncQL = new QLManipulator();
 			SyncQL.min = 1;
@@ -232,11 +232,11 @@ namespace Tormeria.EmuTools.Implants
 		}
 		private void cbProfession_SelectedIndexChanged(object sender, EventArgs e)
 		{
-			ListItem lp = (ListItem)GetView().cbProfession.SelectedItem;
+			ListItem profession = (ListItem)GetView().cbProfession.SelectedItem;
 			foreach(DictionaryEntry o in GetView().ImplantLocations)
 			{
 				ImplantLocation loc = (ImplantLocation)o.Value;
-				loc.Profession = lp.Name;
+				loc.Profession = profession.Name;
 			}
 		}
 		private void btnClusterSearch_Click(object sender, EventArgs e)
@@ -247,9 +247,8 @@ namespace Tormeria.EmuTools.Implants
 				search.SkillsAvailable.Clear();
 				foreach(DataItem di in clusterItems.DataItems.Items)
 				{
-					string c = di.Name;
-					string[] p = c.Split(new char[]{'|'});
-					string name = p[0];
+					string[] parts = di.Name.Split(new char[]{'|'});
+					string name = parts[0];
 					if(!search.SkillsAvailable.Contains(name))
 					{
 						int skillID = di.QLs[0].Effects[0].ID;
@@ -293,9 +292,9 @@ namespace Tormeria.EmuTools.Implants
 		}
 		private void SyncQL_OnDataChanged(object sender, System.EventArgs e)
 		{
-			foreach(ImplantLocation l in GetView().ImplantLocations.Values)
+			foreach(ImplantLocation loc in GetView().ImplantLocations.Values)
 			{
-				l.SetQL(int.Parse(SyncQL.Value.ToString()));
+				loc.SetQL(int.Parse(SyncQL.Value.ToString()));
 			}
 		}
 
@@ -340,12 +339,11 @@ namespace Tormeria.EmuTools.Implants
 			if(skillEmulator.ConfigSettings["filtercharsettings"].Value=="1")
 			{
 				int professionID = skillEmulator.Character.Profession;
-				ListItem prof = new ListItem(skillEmulator.Professions[professionID].Name, skillEmulator.Professions[professionID].ID);
-				GetView().cbProfession.SelectedIndex = GetView().cbProfession.FindStringExact(prof.Name, 0);
+				GetView().cbProfession.SelectedIndex = GetView().cbProfession.FindStringExact(skillEmulator.Professions[professionID].Name, 0);
 			}
 		}
 
-		private void btnShppingList_Click(object sender, System.EventArgs e)
+		private void btnShoppingList_Click(object sender, System.EventArgs e)
 		{
 			string dataPath = Path.Combine(Path.GetTempPath(), "ShoppingListData.xml");
 			SaveData().Save(dataPath);

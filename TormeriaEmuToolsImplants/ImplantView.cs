@@ -31,7 +31,7 @@ namespace Tormeria.EmuTools.Implants
 		public ItemSelectEx selAllQL;
 		public Tormeria.EmuTools.Skills.Tools.EffectsSummary effectsSummary1;
 		public System.Windows.Forms.Button btnSymbiants;
-		public System.Windows.Forms.Button btnShppingList;
+		public System.Windows.Forms.Button btnShoppingList;
 
 		private System.ComponentModel.Container components = null;
 
@@ -100,7 +100,7 @@ namespace Tormeria.EmuTools.Implants
 			this.impHead = new Tormeria.EmuTools.Implants.ImplantLocation();
 			this.tabSummary = new System.Windows.Forms.TabPage();
 			this.effectsSummary1 = new Tormeria.EmuTools.Skills.Tools.EffectsSummary();
-			this.btnShppingList = new System.Windows.Forms.Button();
+			this.btnShoppingList = new System.Windows.Forms.Button();
 			this.tabImps.SuspendLayout();
 			this.tabSetup.SuspendLayout();
 			this.tabSummary.SuspendLayout();
@@ -119,7 +119,7 @@ namespace Tormeria.EmuTools.Implants
 			// 
 			// tabSetup
 			// 
-			this.tabSetup.Controls.Add(this.btnShppingList);
+			this.tabSetup.Controls.Add(this.btnShoppingList);
 			this.tabSetup.Controls.Add(this.btnSymbiants);
 			this.tabSetup.Controls.Add(this.selAllQL);
 			this.tabSetup.Controls.Add(this.btnClusterSearch);
@@ -338,13 +338,13 @@ namespace Tormeria.EmuTools.Implants
 			this.effectsSummary1.Size = new System.Drawing.Size(752, 392);
 			this.effectsSummary1.TabIndex = 0;
 			// 
-			// btnShppingList
+			// btnShoppingList
 			// 
-			this.btnShppingList.Location = new System.Drawing.Point(208, 360);
-			this.btnShppingList.Name = "btnShppingList";
-			this.btnShppingList.Size = new System.Drawing.Size(120, 23);
-			this.btnShppingList.TabIndex = 18;
-			this.btnShppingList.Text = "Print Shopping List";
+			this.btnShoppingList.Location = new System.Drawing.Point(208, 360);
+			this.btnShoppingList.Name = "btnShoppingList";
+			this.btnShoppingList.Size = new System.Drawing.Size(120, 23);
+			this.btnShoppingList.TabIndex = 18;
+			this.btnShoppingList.Text = "Print Shopping List";
 			// 
 			// ImplantView
 			// 

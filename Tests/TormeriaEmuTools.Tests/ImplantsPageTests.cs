@@ -163,7 +163,7 @@ namespace Tormeria.EmuTools.Tests
 				TabPage page = program.Tab("Implants");
 				Cluster(page, "Head", "Treatment", null, "Rifle", 120);
 				Cluster(page, "Feet", "NanoResist", "DodgeRanged", null, 80);
-				string list = Running.Opened(delegate { Running.Find<Button>(page, "btnShppingList").PerformClick(); });
+				string list = Running.Opened(delegate { Running.Find<Button>(page, "btnShoppingList").PerformClick(); });
 				Assert.Equal(Path.Combine(Path.GetTempPath(), "ShoppingList.xml"), list);
 
 				XmlDocument doc = new XmlDocument();
