@@ -151,9 +151,8 @@ namespace Tormeria.EmuTools.Implants
 				{
 					return Interpolater.Value.Effects[0].Value;
 				}
-				catch(Exception error)
+				catch(Exception)
 				{
-					string test = error.Message;
 				}
 				
 				return 0;

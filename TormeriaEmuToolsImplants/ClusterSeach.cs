@@ -20,7 +20,7 @@ namespace Tormeria.EmuTools.Implants
 		private System.Windows.Forms.GroupBox grpDisplayed;
 		private System.Windows.Forms.GroupBox groupBox1;
 		private System.Windows.Forms.Button btnAdd;
-		private System.Windows.Forms.Button button1;
+		private System.Windows.Forms.Button btnRemove;
 		private System.Windows.Forms.ListBox lstNot;
 		private System.Windows.Forms.TextBox txtNot;
 		private System.Windows.Forms.TextBox txtDisplayed;
@@ -96,7 +96,7 @@ namespace Tormeria.EmuTools.Implants
 			this.txtNot = new System.Windows.Forms.TextBox();
 			this.lstNot = new System.Windows.Forms.ListBox();
 			this.btnAdd = new System.Windows.Forms.Button();
-			this.button1 = new System.Windows.Forms.Button();
+			this.btnRemove = new System.Windows.Forms.Button();
 			this.btnSearch = new System.Windows.Forms.Button();
 			this.chkReplace = new System.Windows.Forms.CheckBox();
 			this.grpDisplayed.SuspendLayout();
@@ -175,13 +175,13 @@ namespace Tormeria.EmuTools.Implants
 			this.btnAdd.Text = "Add ->";
 			this.btnAdd.Click += new System.EventHandler(this.btnAdd_Click);
 			// 
-			// button1
+			// btnRemove
 			// 
-			this.button1.Location = new System.Drawing.Point(183, 112);
-			this.button1.Name = "button1";
-			this.button1.TabIndex = 6;
-			this.button1.Text = "<-Remove";
-			this.button1.Click += new System.EventHandler(this.button1_Click);
+			this.btnRemove.Location = new System.Drawing.Point(183, 112);
+			this.btnRemove.Name = "btnRemove";
+			this.btnRemove.TabIndex = 6;
+			this.btnRemove.Text = "<-Remove";
+			this.btnRemove.Click += new System.EventHandler(this.btnRemove_Click);
 			// 
 			// btnSearch
 			// 
@@ -205,7 +205,7 @@ namespace Tormeria.EmuTools.Implants
 			this.ClientSize = new System.Drawing.Size(439, 277);
 			this.Controls.Add(this.chkReplace);
 			this.Controls.Add(this.btnSearch);
-			this.Controls.Add(this.button1);
+			this.Controls.Add(this.btnRemove);
 			this.Controls.Add(this.btnAdd);
 			this.Controls.Add(this.groupBox1);
 			this.Controls.Add(this.grpDisplayed);
@@ -216,7 +216,7 @@ namespace Tormeria.EmuTools.Implants
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
 			this.Text = "My Skills Display Utility";
-			this.Load += new System.EventHandler(this.SkillAdder_Load);
+			this.Load += new System.EventHandler(this.ClusterSeach_Load);
 			this.grpDisplayed.ResumeLayout(false);
 			this.groupBox1.ResumeLayout(false);
 			this.ResumeLayout(false);
@@ -247,7 +247,7 @@ namespace Tormeria.EmuTools.Implants
 			lstDisplayed.SelectedIndex = lstDisplayed.FindString(txtDisplayed.Text);
 		}
 
-		private void SkillAdder_Load(object sender, System.EventArgs e)
+		private void ClusterSeach_Load(object sender, System.EventArgs e)
 		{
 			// don't load if already loaded
 			if(lstNot.Items.Count > 0 || lstDisplayed.Items.Count > 0)
@@ -270,7 +270,7 @@ namespace Tormeria.EmuTools.Implants
 			}
 		}
 
-		private void button1_Click(object sender, System.EventArgs e)
+		private void btnRemove_Click(object sender, System.EventArgs e)
 		{
 			if(lstDisplayed.SelectedItem != null)
 			{

@@ -279,8 +279,7 @@ namespace Tormeria.EmuTools.Implants
 		{
 			get
 			{
-				int t = this.cbType.SelectedIndex;
-				if (t == 0)
+				if (this.cbType.SelectedIndex == 0)
 				{
 					return GetClusterEffects();
 				}
@@ -472,11 +471,11 @@ namespace Tormeria.EmuTools.Implants
 				{
 					cbImplantItems.Items.Add("-----------------------------------------------");
 				}
-				IIndexItemGroup item = curSlot[i];
-				for (int j = 0; j < item.Count; j++)
+				IIndexItemGroup group = curSlot[i];
+				for (int j = 0; j < group.Count; j++)
 				{
-					IIndexItem skillItem = item[j];
-					cbImplantItems.Items.Add(new ListItemString(skillItem.Name + " (" + skillItem.MinQL.ToString() + ")", skillItem.Name));
+					IIndexItem indexItem = group[j];
+					cbImplantItems.Items.Add(new ListItemString(indexItem.Name + " (" + indexItem.MinQL.ToString() + ")", indexItem.Name));
 				}
 			}
 		}
@@ -533,8 +532,7 @@ namespace Tormeria.EmuTools.Implants
 			if (search != ",,")
 			{
 				search = search + "|" + group;
-				IDataItem buff = implantData.FindItem(search);
-				ImplantItem = buff;
+				ImplantItem = implantData.FindItem(search);
 			}
 			else
 			{
@@ -603,9 +601,8 @@ namespace Tormeria.EmuTools.Implants
 					CurrentItem = buff;
 					BuffChange();
 				}
-				catch (Exception x)
+				catch (Exception)
 				{
-					string y = x.Message;
 				}
 			}
 			else

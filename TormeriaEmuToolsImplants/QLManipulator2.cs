@@ -11,7 +11,7 @@ namespace Tormeria.EmuTools.Implants
 		
 		private int value = 0;
 		private string name = string.Empty;
-		private EventHandler myEvent;
+		private EventHandler dataChangedHandler;
 		public string AllStats
 		{
 			get
@@ -46,9 +46,9 @@ namespace Tormeria.EmuTools.Implants
 			{
 				this.value = val;
 
-				if(myEvent != null)
+				if(dataChangedHandler != null)
 				{					
-					myEvent(this, new EventArgs());
+					dataChangedHandler(this, new EventArgs());
 				}
 			}			
 		}
@@ -77,13 +77,13 @@ namespace Tormeria.EmuTools.Implants
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			add
 			{
-				myEvent += value;
+				dataChangedHandler += value;
 			}
 			
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			remove
 			{
-				myEvent -= value;
+				dataChangedHandler -= value;
 			}
 		}
 		
