@@ -193,13 +193,13 @@ namespace Tormeria.EmuTools.Data.Nano
 			{
 				foreach(XmlNode node in item.SelectSingleNode("t").ChildNodes)
 				{
-					String toolTip = node.Attributes["tg"].InnerText;
+					String target = node.Attributes["tg"].InnerText;
 					int stat = int.Parse(node.Attributes["st"].InnerText);
 					int val  = int.Parse(node.Attributes["sv"].InnerText);
 					String op = node.Attributes["op"].InnerText;
 					String copOp = node.Attributes["cop"].InnerText;
 
-					Requirement req = new Requirement(stat, val, op, copOp, toolTip);
+					Requirement req = new Requirement(stat, val, op, copOp, target);
 					nano.ToUse.Add(req);
 				}
 			}

@@ -28,25 +28,25 @@ namespace Tormeria.EmuTools.Data.Nano
 		#region static functions
 		public static IIndexItems CreateImplantIndexItems(String WorkingDirectory)
 		{	
-			IndexItemsNano IIIContainer = new IndexItemsNano();
-			IIIContainer.SetWorkingDirectory(WorkingDirectory);
-			IIIContainer.SetFile("Generic", GENERIC_INDEX);
-			IIIContainer.SetFile("Adventurer", ADVENTURER_INDEX);
-			IIIContainer.SetFile("Agent", AGENT_INDEX);
-			IIIContainer.SetFile("Bureaucrat", BUREAUCRAT_INDEX);
-			IIIContainer.SetFile("Doctor", DOCTOR_INDEX);
-			IIIContainer.SetFile("Enforcer", ENFORCER_INDEX);
-			IIIContainer.SetFile("Engineer", ENGINEER_INDEX);
-			IIIContainer.SetFile("Fixer", FIXER_INDEX);
-			IIIContainer.SetFile("Keeper", KEEPER_INDEX);
-			IIIContainer.SetFile("Martial Artist", MARTIAL_INDEX);
-			IIIContainer.SetFile("Meta-Physicist", META_INDEX);
-			IIIContainer.SetFile("Nano-Technician", NANO_INDEX);
-			IIIContainer.SetFile("Shade", SHADE_INDEX);
-			IIIContainer.SetFile("Soldier", SOLDIER_INDEX);
-			IIIContainer.SetFile("Trader", TRADER_INDEX);				
+			IndexItemsNano items = new IndexItemsNano();
+			items.SetWorkingDirectory(WorkingDirectory);
+			items.SetFile("Generic", GENERIC_INDEX);
+			items.SetFile("Adventurer", ADVENTURER_INDEX);
+			items.SetFile("Agent", AGENT_INDEX);
+			items.SetFile("Bureaucrat", BUREAUCRAT_INDEX);
+			items.SetFile("Doctor", DOCTOR_INDEX);
+			items.SetFile("Enforcer", ENFORCER_INDEX);
+			items.SetFile("Engineer", ENGINEER_INDEX);
+			items.SetFile("Fixer", FIXER_INDEX);
+			items.SetFile("Keeper", KEEPER_INDEX);
+			items.SetFile("Martial Artist", MARTIAL_INDEX);
+			items.SetFile("Meta-Physicist", META_INDEX);
+			items.SetFile("Nano-Technician", NANO_INDEX);
+			items.SetFile("Shade", SHADE_INDEX);
+			items.SetFile("Soldier", SOLDIER_INDEX);
+			items.SetFile("Trader", TRADER_INDEX);				
 			
-			return IIIContainer;
+			return items;
 		}
 
 		public static IIndexItems CreateAlternateImplantIndexItems(DataItemLookup itemLookup)

@@ -79,7 +79,7 @@ namespace Tormeria.EmuTools.Data.Nano
 				slots.Add(new IndexItemSlot(slot));
 			}
 
-			IndexItemSlot cslot = slots[slot] as IndexItemSlot;
+			IndexItemSlot indexSlot = slots[slot] as IndexItemSlot;
 			IndexItemGroup group = new IndexItemGroup();
 
 			String line;
@@ -97,7 +97,7 @@ namespace Tormeria.EmuTools.Data.Nano
 			}
 			reader.Close();
 
-			cslot.Add(group);
+			indexSlot.Add(group);
 		}		
 		public void LoadAll()
 		{
