@@ -141,7 +141,7 @@ namespace Tormeria.EmuTools
 		
 		public event EventHandler OnShowStats;
 		protected IDataManipulator m_Data;
-		public System.Windows.Forms.Label lvlCaption;
+		public System.Windows.Forms.Label lblCaption;
 		protected Timer timer = null;
 		protected int timerIterations = 0;
 		private FocusManager focus;
@@ -179,7 +179,7 @@ namespace Tormeria.EmuTools
 			focus.Add(txtData);
 			focus.Add(btnMax);
 			focus.Add(btnMin);
-			focus.Add(lvlCaption);
+			focus.Add(lblCaption);
 			ResizePanel();
 		}
 
@@ -214,7 +214,7 @@ namespace Tormeria.EmuTools
 		{
 			this.components = new System.ComponentModel.Container();
 			System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(ItemSelectEx));
-			this.lvlCaption = new System.Windows.Forms.Label();
+			this.lblCaption = new System.Windows.Forms.Label();
 			this.panel1 = new System.Windows.Forms.Panel();
 			this.btnMin = new System.Windows.Forms.Button();
 			this.btnMax = new System.Windows.Forms.Button();
@@ -227,16 +227,16 @@ namespace Tormeria.EmuTools
 			this.panel2.SuspendLayout();
 			this.SuspendLayout();
 			// 
-			// lvlCaption
+			// lblCaption
 			// 
-			this.lvlCaption.Dock = System.Windows.Forms.DockStyle.Left;
-			this.lvlCaption.Location = new System.Drawing.Point(0, 0);
-			this.lvlCaption.Name = "lvlCaption";
-			this.lvlCaption.Size = new System.Drawing.Size(94, 20);
-			this.lvlCaption.TabIndex = 0;
-			this.lvlCaption.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
-			this.lvlCaption.MouseMove += new System.Windows.Forms.MouseEventHandler(this.lvlCaption_MouseMove);
-			this.lvlCaption.MouseLeave += new System.EventHandler(this.lvlCaption_MouseLeave);
+			this.lblCaption.Dock = System.Windows.Forms.DockStyle.Left;
+			this.lblCaption.Location = new System.Drawing.Point(0, 0);
+			this.lblCaption.Name = "lblCaption";
+			this.lblCaption.Size = new System.Drawing.Size(94, 20);
+			this.lblCaption.TabIndex = 0;
+			this.lblCaption.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+			this.lblCaption.MouseMove += new System.Windows.Forms.MouseEventHandler(this.lblCaption_MouseMove);
+			this.lblCaption.MouseLeave += new System.EventHandler(this.lblCaption_MouseLeave);
 			// 
 			// panel1
 			// 
@@ -307,14 +307,14 @@ namespace Tormeria.EmuTools
 			this.txtData.Size = new System.Drawing.Size(42, 20);
 			this.txtData.TabIndex = 2;
 			this.txtData.Text = "";
-			this.txtData.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtData_KeyPress_1);
+			this.txtData.KeyPress += new System.Windows.Forms.KeyPressEventHandler(this.txtData_KeyPress);
 			this.txtData.Leave += new System.EventHandler(this.txtData_Leave);
 			// 
 			// panel2
 			// 
 			this.panel2.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Left) 
 				| System.Windows.Forms.AnchorStyles.Right)));
-			this.panel2.Controls.Add(this.lvlCaption);
+			this.panel2.Controls.Add(this.lblCaption);
 			this.panel2.Controls.Add(this.panel1);
 			this.panel2.Location = new System.Drawing.Point(1, 1);
 			this.panel2.Name = "panel2";
@@ -474,11 +474,11 @@ namespace Tormeria.EmuTools
 		{
 			get
 			{
-				return lvlCaption.Width;
+				return lblCaption.Width;
 			}
 			set
 			{
-				lvlCaption.Width = value;
+				lblCaption.Width = value;
 			}
 		}
 
@@ -490,7 +490,7 @@ namespace Tormeria.EmuTools
 		public virtual void SetData(IDataManipulator data)
 		{
 			m_Data = data;			
-			lvlCaption.Text = data.Name;
+			lblCaption.Text = data.Name;
 			SetTextValue(m_Data.Value.ToString());
 			// Later value changes refresh the text and tooltips through m_Data_OnDataChanged.
 			m_Data.OnDataChanged +=new EventHandler(m_Data_OnDataChanged);
@@ -521,7 +521,7 @@ namespace Tormeria.EmuTools
 				OnShowStats(m_Data, new EventArgs());
 		}
 
-		private void txtData_KeyPress_1(object sender, System.Windows.Forms.KeyPressEventArgs e)
+		private void txtData_KeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e)
 		{
 			// Only digits and backspace (character 8) get through. Together with MaxLength 5,
 			// typed values range from 0 to 99999.
@@ -650,7 +650,7 @@ namespace Tormeria.EmuTools
 		{
 			get
 			{
-				return this.lvlCaption.Text;
+				return this.lblCaption.Text;
 			}
 		}
 
@@ -728,14 +728,14 @@ namespace Tormeria.EmuTools
 			ResizePanel();
 		}
 
-		private void lvlCaption_MouseMove(object sender, MouseEventArgs e)
+		private void lblCaption_MouseMove(object sender, MouseEventArgs e)
 		{
 			// The stats text is fetched again on every mouse move, so the tooltip follows the
 			// current data.
 			tip.SetToolTip((Control)sender, m_Data.AllStats);
 		}
 
-		private void lvlCaption_MouseLeave(object sender, EventArgs e)
+		private void lblCaption_MouseLeave(object sender, EventArgs e)
 		{
 			tip.SetToolTip((Control)sender, string.Empty);
 		}

@@ -120,8 +120,8 @@ namespace Tormeria.EmuTools
         int itemWidth = ItemWidth - (ItemDefaultLabelWidth - ItemLabelWidth);
 
         // Example: height 80 with 20-pixel items gives 4 per column, so 10 items need 3 columns.
-        int nPerCol = (int)Math.Floor((double)this.ClientRectangle.Height / (double)ItemHeight);
-        int nCols   = (int)Math.Ceiling((double)Items.Count / (double)nPerCol);
+        int nPerCol = (int)Math.Floor((double)this.ClientRectangle.Height / ItemHeight);
+        int nCols   = (int)Math.Ceiling((double)Items.Count / nPerCol);
 
         // A pane shorter than one item ends up with no editors.
         if(nPerCol < 1) return;
@@ -130,34 +130,34 @@ namespace Tormeria.EmuTools
         int col = 0;
         int nCol = 0;
         yPos = 0; xPos = 2;
-        foreach(IDataManipulator guiel in Items)
+        foreach(IDataManipulator manip in Items)
         {
-          ItemSelectEx ise = new ItemSelectEx();
-          ise.GotFocus  += new EventHandler(itemSel_GotFocus);
-          ise.LostFocus += new EventHandler(itemSel_LostFocus);
+          ItemSelectEx editor = new ItemSelectEx();
+          editor.GotFocus  += new EventHandler(itemSel_GotFocus);
+          editor.LostFocus += new EventHandler(itemSel_LostFocus);
           // MinMax and the focus setting are read here, so changing them affects only the next
           // Render.
-          ise.MinVisible = MinMax;
-          ise.MaxVisible = MinMax;
-          if(EditableItems.ContainsKey(guiel.Name))
+          editor.MinVisible = MinMax;
+          editor.MaxVisible = MinMax;
+          if(EditableItems.ContainsKey(manip.Name))
           {
-            ise.ReadOnly = false;
+            editor.ReadOnly = false;
           }
           else
           {
             // Read-only entries always hide min and max, whatever MinMax says.
-            ise.ReadOnly = true;
-            ise.MinVisible = false;
-            ise.MaxVisible = false;
+            editor.ReadOnly = true;
+            editor.MinVisible = false;
+            editor.MaxVisible = false;
           }
-          ise.ShowFocus = showFocusRect;
-          ise.SetData(guiel);
-          ise.LabelWidth = ItemLabelWidth;
-          ise.Width      = itemWidth;
-          ise.Top        = yPos;
-          ise.Left       = xPos;
-          ise.Visible    = true;
-          this.Controls.Add(ise);
+          editor.ShowFocus = showFocusRect;
+          editor.SetData(manip);
+          editor.LabelWidth = ItemLabelWidth;
+          editor.Width      = itemWidth;
+          editor.Top        = yPos;
+          editor.Left       = xPos;
+          editor.Visible    = true;
+          this.Controls.Add(editor);
 
           yPos += ItemHeight;
           col++;
