@@ -201,7 +201,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 		{
 			this.Columns.Clear();
 
-			ColumnManager CM = new ColumnManager();
+			ColumnManager allGroups = new ColumnManager();
 
 
 			// With no effects, Columns stays empty and the height is left unchanged.
@@ -211,16 +211,16 @@ namespace Tormeria.EmuTools.Skills.Tools
 			}
 
 
-			ArrayList C;
-			bool ncat;
+			ArrayList group;
+			bool headingAdded;
 			Tormeria.EmuTools.Interface.Skills.Item.ISkillCategory skillCategory;
 			Tormeria.EmuTools.Interface.Skills.Item.ISkillItem skillItem;
 			NameValue nv;
 
 			foreach(int catid in this.skillItemCollection.Categories.GetIDs())
 			{
-				ncat = false;
-				C = new ArrayList();
+				headingAdded = false;
+				group = new ArrayList();
 
 
 				skillCategory = this.skillItemCollection.Categories[catid];
@@ -233,10 +233,10 @@ namespace Tormeria.EmuTools.Skills.Tools
 					{
 						// The heading is added only before the first matching item, so a category
 						// with no matching item produces no group.
-						if(!ncat)
+						if(!headingAdded)
 						{
-							ncat = true;
-							C.Add("[" + skillCategory.Name + "]");
+							headingAdded = true;
+							group.Add("[" + skillCategory.Name + "]");
 						}
 
 						nv = new NameValue();
@@ -244,21 +244,21 @@ namespace Tormeria.EmuTools.Skills.Tools
 						nv.Value = Lookup.AttributeValue(skillItem.ID, this.effects.GetByID(skillItem.ID).Value);
 
 
-						C.Add(nv);
+						group.Add(nv);
 					}
 				}
 
 
-				if(ncat)
+				if(headingAdded)
 				{
-					CM.Column.Add(C);
+					allGroups.Column.Add(group);
 				}
 			}
 
 
 			// Target size per column in TotalCount units, rounded up so that every group finds a
 			// column: 11 lines over 2 columns gives 6.
-			int itemsInColumn = (CM.TotalCount + this.columns - 1)/this.columns;
+			int itemsInColumn = (allGroups.TotalCount + this.columns - 1)/this.columns;
 			int maxCount = 0;
 
 			for(int i=0; i<this.columns; i++)
@@ -268,10 +268,10 @@ namespace Tormeria.EmuTools.Skills.Tools
 				// Whole groups are taken in order until the target is reached, so a group is never
 				// split and a column can exceed the target; groups of 4 and 3 with a target of 5
 				// give a first column of 4+1+3 = 8.
-				while(CM.Column.Count>0 && column.TotalCount<itemsInColumn)
+				while(allGroups.Column.Count>0 && column.TotalCount<itemsInColumn)
 				{
-					column.Column.Add(CM.Column[0]);
-					CM.Column.RemoveAt(0);
+					column.Column.Add(allGroups.Column[0]);
+					allGroups.Column.RemoveAt(0);
 				}
 
 				if(column.TotalCount>maxCount)
@@ -317,25 +317,25 @@ namespace Tormeria.EmuTools.Skills.Tools
 			int y = lineSpace;
 			int x = lineSpace;
 
-			Font C = new Font(this.Font.FontFamily, 
+			Font boldFont = new Font(this.Font.FontFamily, 
 				this.Font.Size, 
 				FontStyle.Bold, 
 				this.Font.Unit, 
 				this.Font.GdiCharSet);
 
-			foreach(ColumnManager CM in this.Columns)
+			foreach(ColumnManager column in this.Columns)
 			{
-				foreach(ArrayList A in CM.Column)
+				foreach(ArrayList group in column.Column)
 				{
 					// Entry 0 of each group is the category heading, drawn in bold; each pair
 					// below it takes one line, with values starting at the widest caption width.
-					g.DrawString(A[0].ToString(), C, SystemBrushes.ControlText, x, y);
+					g.DrawString(group[0].ToString(), boldFont, SystemBrushes.ControlText, x, y);
 
-					for(int i=1; i<A.Count; i++)
+					for(int i=1; i<group.Count; i++)
 					{
 						y += this.itemHeight + lineSpace;
 
-						NameValue info = (NameValue)A[i];
+						NameValue info = (NameValue)group[i];
 
 						g.DrawString(info.Name, this.Font, SystemBrushes.ControlText, x, y);
 						g.DrawString(info.Value, this.Font, SystemBrushes.ControlText, x + this.itemCaptionWidth, y);
@@ -350,7 +350,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 				y = lineSpace;
 				x += this.itemWidth;
 			}
-			C.Dispose();
+			boldFont.Dispose();
 		}
 
 		private void EffectsSummaryInner_Resize(object sender, EventArgs e)
@@ -435,14 +435,14 @@ namespace Tormeria.EmuTools.Skills.Tools
 			{
 				int itemCount = 0;
 
-				foreach(ArrayList A in this.Column)
+				foreach(ArrayList group in this.Column)
 				{
 					if(itemCount > 0)
 					{
 						itemCount++;
 					}
 
-					itemCount += A.Count;
+					itemCount += group.Count;
 				}
 
 				return itemCount;
