@@ -111,7 +111,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 		{
 			this.Name = "RequirementsSummaryInner";
 			this.Size = new System.Drawing.Size(144, 64);
-			this.Paint += new System.Windows.Forms.PaintEventHandler(this.EffectsSummaryInner_Paint);
+			this.Paint += new System.Windows.Forms.PaintEventHandler(this.RequirementsSummaryInner_Paint);
 
 		}
 		#endregion
@@ -153,8 +153,8 @@ namespace Tormeria.EmuTools.Skills.Tools
 		{
 			this.Columns.Clear();
 
-			ColumnManager CM = new ColumnManager();
-			ArrayList C=new ArrayList();
+			ColumnManager column = new ColumnManager();
+			ArrayList group=new ArrayList();
 
 			for(int i=0; i<this.requirements.Count(); i++)
 			{
@@ -264,12 +264,12 @@ namespace Tormeria.EmuTools.Skills.Tools
 				NameValue nv = new NameValue();
 				nv.Name = sb.ToString();
 
-				C.Add(nv);
+				group.Add(nv);
 			}
 
 			// All lines form one group in one column, so TotalCount equals the number of
 			// requirements.
-			CM.Column.Add(C);
+			column.Column.Add(group);
 
 			System.Drawing.Graphics g = this.CreateGraphics();
 			// Line height is taken from a fixed sample string in the control font.
@@ -279,11 +279,10 @@ namespace Tormeria.EmuTools.Skills.Tools
 			Size itemSize = size.ToSize();
 
 			int columns = 1;
-			int itemsInColumn = CM.TotalCount/columns;
-			Columns.Add(CM);
+			int itemsInColumn = column.TotalCount/columns;
+			Columns.Add(column);
 
 			int itemHeight = itemSize.Height;
-			int clientHeight = this.ClientSize.Height;
 			int lineSpace = 1;
 			// Three requirements at 13 pixels give 3*13+3*1 = 42, so Height becomes 52.
 			int newHeight = itemsInColumn * itemHeight + itemsInColumn * lineSpace;
@@ -294,15 +293,15 @@ namespace Tormeria.EmuTools.Skills.Tools
 			}
 		}
 
-		private void EffectsSummaryInner_Paint(object sender, PaintEventArgs e)
+		private void RequirementsSummaryInner_Paint(object sender, PaintEventArgs e)
 		{
 			// The handler detaches itself while drawing and reattaches afterwards, keeping one
 			// subscription.
-			this.Paint -= new PaintEventHandler(EffectsSummaryInner_Paint);
+			this.Paint -= new PaintEventHandler(RequirementsSummaryInner_Paint);
 
 			this.DrawRequirements(e.Graphics);
 
-			this.Paint += new PaintEventHandler(EffectsSummaryInner_Paint);
+			this.Paint += new PaintEventHandler(RequirementsSummaryInner_Paint);
 		}
 
 		private void DrawRequirements(Graphics g)
@@ -317,9 +316,6 @@ namespace Tormeria.EmuTools.Skills.Tools
 			SizeF size = g.MeasureString("ChemicalDamageModifier ", this.Font);
 			Size itemSize = size.ToSize();
 			int itemHeight = itemSize.Height;
-			Size clientSize = this.ClientSize;
-
-			int clientHeight = clientSize.Height;
 			int x = 1;
 			int y = 1;
 
@@ -328,26 +324,25 @@ namespace Tormeria.EmuTools.Skills.Tools
 			// Any ColumnManager after the first starts one pixel to the right of this offset,
 			// which is the sample width plus 200 pixels.
 			int col2X = itemSize.Width + longest;
-			int col2Y = y;
 
 			int col1X = x;
 			int col1Y = y;
 
 			int captionWidth = itemSize.Width;
 
-			Font C = new Font(this.Font.FontFamily, 
+			Font boldFont = new Font(this.Font.FontFamily, 
 				this.Font.Size, 
 				FontStyle.Bold, 
 				this.Font.Unit, 
 				this.Font.GdiCharSet);
 
-			foreach(ColumnManager CM in this.Columns)
+			foreach(ColumnManager column in this.Columns)
 			{
-				foreach(ArrayList A in CM.Column)
+				foreach(ArrayList group in column.Column)
 				{
-					for(int i=0; i<A.Count; i++)
+					for(int i=0; i<group.Count; i++)
 					{
-						NameValue nv = (NameValue)A[i];
+						NameValue nv = (NameValue)group[i];
 
 						g.DrawString(nv.Name, this.Font, SystemBrushes.ControlText, col1X, col1Y);
 						g.DrawString(nv.Value, this.Font, SystemBrushes.ControlText, col1X + captionWidth, col1Y);
@@ -365,7 +360,7 @@ namespace Tormeria.EmuTools.Skills.Tools
 				col1Y=y;
 				col1X=col2X + x;
 			}
-			C.Dispose();
+			boldFont.Dispose();
 		}
 	}
 }
